@@ -218,7 +218,7 @@ Partial Public Class CalculateAttendenceManagement
                         ' 8 is passed as the DateInterval, which is Minute, so mindif is in
                         ' minutes. Group shifts match on either side of the begin time and add
                         ' no punch-begin tolerance.
-                        mindif = Math.Abs(DateDiff(ShiftDuration, ObjAttendanceLog.FirstPunch, ObjAttendanceLog.AttendanceDate.ToString("yyyy-MM-dd") + " " + ShiftDetails.Item(0).Item("BeginTime")))
+                        mindif = Math.Abs(DateDiff(CType(ShiftDuration, DateInterval), ObjAttendanceLog.FirstPunch, ObjAttendanceLog.AttendanceDate.ToString("yyyy-MM-dd") + " " + ShiftDetails.Item(0).Item("BeginTime")))
                         If mindif < MinDiff Then
                             ObjAttendanceLog.ShiftId = ShiftDetails.Item(0).Item("ShiftId")
                             MinDiff = mindif

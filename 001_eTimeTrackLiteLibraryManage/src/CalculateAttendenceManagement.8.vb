@@ -174,7 +174,7 @@ Partial Public Class CalculateAttendenceManagement
             If objCategory.ConsiderFirstLastPunch = True Then
                 ' Seconds are cut off before the difference is taken: 08:00:59 to 17:00:10
                 ' gives 540 minutes.
-                ndiff += Math.Abs(DateDiff(DateInterval.Minute, (DirectCast(objAttendanceLog.LogRecords.Item(0), logs).LogDate.ToString("yyyy-MM-dd HH:mm")), (DirectCast(objAttendanceLog.LogRecords.Item(objAttendanceLog.LogRecords.Count - 1), logs).LogDate.ToString("yyyy-MM-dd HH:mm"))))
+                ndiff += Math.Abs(DateDiff("n", (DirectCast(objAttendanceLog.LogRecords.Item(0), logs).LogDate.ToString("yyyy-MM-dd HH:mm")), (DirectCast(objAttendanceLog.LogRecords.Item(objAttendanceLog.LogRecords.Count - 1), logs).LogDate.ToString("yyyy-MM-dd HH:mm"))))
             Else
                 nCount = 0
                 While nCount < objAttendanceLog.LogRecords.Count
@@ -202,7 +202,7 @@ Partial Public Class CalculateAttendenceManagement
                         If nLogCount = objAttendanceLog.LogRecords.Count Then
                             nLogCount -= 1
                         End If
-                        ndiff += Math.Abs(DateDiff(DateInterval.Minute, (DirectCast(objAttendanceLog.LogRecords.Item(nCount), logs).LogDate.ToString("yyyy-MM-dd HH:mm")), (DirectCast(objAttendanceLog.LogRecords.Item(nLogCount), logs).LogDate.ToString("yyyy-MM-dd HH:mm"))))
+                        ndiff += Math.Abs(DateDiff("n", (DirectCast(objAttendanceLog.LogRecords.Item(nCount), logs).LogDate.ToString("yyyy-MM-dd HH:mm")), (DirectCast(objAttendanceLog.LogRecords.Item(nLogCount), logs).LogDate.ToString("yyyy-MM-dd HH:mm"))))
                         nCount = nLogCount
                     End If
                     nCount += 1

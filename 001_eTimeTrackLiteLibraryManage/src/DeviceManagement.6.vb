@@ -67,7 +67,7 @@ Partial Public Class DeviceManagement
 
             Dim ObjOleDbCommand As OleDbCommand = New OleDbCommand
             ObjOleDbCommand.CommandText = "select * from ParallelDatabaseDetails"
-            ObjOleDbDataReader = DatabaseLayer.DatabaseConnection.MyExecuteReader(ObjOleDbCommand)
+            ObjOleDbDataReader = eTimeTrackLiteLibrary.DatabaseConnection.MyExecuteReader(ObjOleDbCommand)
 
             If ObjOleDbDataReader.Read Then
                 objParallelDatabaseDetails.DatabaseName = ObjOleDbDataReader("DatabaseName")
@@ -115,7 +115,7 @@ Partial Public Class DeviceManagement
 
             Dim ObjOleDbCommand As OleDbCommand = New OleDbCommand
             ObjOleDbCommand.CommandText = "select * from ParallelAttLogExportDetails"
-            ObjOleDbDataReader = DatabaseLayer.DatabaseConnection.MyExecuteReader(ObjOleDbCommand)
+            ObjOleDbDataReader = eTimeTrackLiteLibrary.DatabaseConnection.MyExecuteReader(ObjOleDbCommand)
 
             If ObjOleDbDataReader.Read Then
                 objParallelAttLogExportDetails.DatabaseName = ObjOleDbDataReader("DatabaseName")

@@ -7,7 +7,6 @@ Imports System.Drawing
 Imports System.IO.Ports
 
 Imports System.Data
-Imports System.String
 Imports System.Drawing.Printing
 
 Imports eTimeTrackLiteLibrary.Utilities.CommonFunctions

@@ -1,0 +1,78 @@
+Imports System.Security.Cryptography
+Imports eTimeTrackLiteLibrary.Utilities
+
+Public Class CommonFunctionsTests
+
+    <Theory>
+    <InlineData("12", True), InlineData("-3", True), InlineData("2.50", True), InlineData(" 7 ", True)>
+    <InlineData("", False), InlineData(Nothing, False), InlineData("12a", False), InlineData("1.2.3", False), InlineData("1,000", False)>
+    Public Sub ValidateNumeric_AcceptsSignedDecimalsOnly(ByVal Value As String, ByVal Expected As Boolean)
+        Assert.Equal(Expected, CommonFunctions.ValidateNumeric(Value))
+    End Sub
+
+    <Theory>
+    <InlineData("0", True), InlineData("-15", True), InlineData("123456", True)>
+    <InlineData("1.5", False), InlineData("", False), InlineData("12a", False), InlineData("99999999999", False)>
+    Public Sub ValidateInteger_AcceptsWholeNumbersThatFitAnInteger(ByVal Value As String, ByVal Expected As Boolean)
+        Assert.Equal(Expected, CommonFunctions.ValidateInteger(Value))
+    End Sub
+
+    <Theory>
+    <InlineData("a[b", True), InlineData("a]b", True), InlineData("o'neil", True), InlineData("hi!", True)>
+    <InlineData("me@x", True), InlineData("50%", True), InlineData("no#1", True)>
+    <InlineData("admin_1.x-y", False), InlineData(Nothing, False)>
+    Public Sub CheckSpecialCharacters_FindsTheCharactersLoginsMayNotHold(ByVal Login As String, ByVal Expected As Boolean)
+        Assert.Equal(Expected, CommonFunctions.CheckSpecialCharacters(Login))
+    End Sub
+
+    <Theory>
+    <InlineData(1, 1), InlineData(7, 1), InlineData(8, 2), InlineData(14, 2), InlineData(15, 3), InlineData(28, 4), InlineData(29, 5), InlineData(31, 5)>
+    Public Sub CalculateWeekNumberForAtt_CountsTheWeekdaysOccurrenceInTheMonth(ByVal Day As Integer, ByVal Expected As Integer)
+        Assert.Equal(Expected, CommonFunctions.CalculateWeekNumberForAtt(New Date(2024, 3, Day)))
+    End Sub
+
+    <Fact>
+    Public Sub CalculateWeekNumberForAtt_MatchesWhichSaturdayAsTheCalculationDoes()
+        ' 9 and 23 March 2024 are the 2nd and 4th Saturdays, 16 March the 3rd.
+        Dim SaturdayRecords As String = "2,4,"
+        Assert.True(SaturdayRecords.Contains(CommonFunctions.CalculateWeekNumberForAtt(#3/9/2024#) & ","))
+        Assert.True(SaturdayRecords.Contains(CommonFunctions.CalculateWeekNumberForAtt(#3/23/2024#) & ","))
+        Assert.False(SaturdayRecords.Contains(CommonFunctions.CalculateWeekNumberForAtt(#3/16/2024#) & ","))
+    End Sub
+
+    <Theory>
+    <InlineData("2024-01-15", "2024-01-31"), InlineData("2024-02-10 13:45", "2024-02-29"), InlineData("2023-02-01", "2023-02-28")>
+    <InlineData("1900-02-05", "1900-02-28"), InlineData("2000-02-05", "2000-02-29"), InlineData("2024-04-30", "2024-04-30"), InlineData("2024-12-01", "2024-12-31")>
+    Public Sub LastDayOfMonth_GivesTheMonthsLastDayAtMidnight(ByVal AnyDate As String, ByVal Expected As String)
+        Assert.Equal(Date.Parse(Expected), CommonFunctions.LastDayOfMonth(Date.Parse(AnyDate)))
+    End Sub
+
+    <Theory>
+    <InlineData("EMP012", "EMP", "012"), InlineData("123", "", "123"), InlineData("ABC", "ABC", "0"), InlineData("A1B2", "AB", "12"), InlineData(Nothing, "", "0")>
+    Public Sub BreakStringIntoStringandNumber_SplitsLettersFromDigits(ByVal Code As String, ByVal StringCode As String, ByVal NumericCode As String)
+        Dim OutString As String = Nothing, OutNumber As String = Nothing
+        CommonFunctions.BreakStringIntoStringandNumber(Code, OutString, OutNumber)
+        Assert.Equal(StringCode, OutString)
+        Assert.Equal(NumericCode, OutNumber)
+    End Sub
+
+    <Fact>
+    Public Sub Encryption64_DecryptsWithTheSameKeyOnly()
+        Dim Plain As String = "s3cret pässword"
+        Dim Encrypted As String = New Encryption64().Encrypt(Plain, "YOUR_ENCRYPTION_KEY")
+        Assert.NotEqual(Plain, Encrypted)
+        Convert.FromBase64String(Encrypted)
+        Assert.Equal(Plain, Encryption64.Decrypt(Encrypted, "YOUR_ENCRYPTION_KEY"))
+        Assert.ThrowsAny(Of CryptographicException)(Function() Encryption64.Decrypt(Encrypted, "ENCRYPTION_KEY_PLACEHOLDER"))
+    End Sub
+
+    <Fact>
+    Public Sub Encryption64_RejectsAlteredTextAndKeepsEmptyTextEmpty()
+        Dim Bytes As Byte() = Convert.FromBase64String(Encryption64.Encrypt("template", "<ENCRYPTION_KEY>"))
+        Bytes(20) = Bytes(20) Xor CByte(1)
+        Assert.ThrowsAny(Of CryptographicException)(Function() Encryption64.Decrypt(Convert.ToBase64String(Bytes), "<ENCRYPTION_KEY>"))
+        ' The seeded parallel-database password is empty and is decrypted on every upload.
+        Assert.Equal("", Encryption64.Decrypt("", "YOUR_ENCRYPTION_KEY"))
+        Assert.Equal("", Encryption64.Encrypt("", "YOUR_ENCRYPTION_KEY"))
+    End Sub
+End Class
