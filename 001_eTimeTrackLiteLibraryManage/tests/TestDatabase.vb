@@ -60,6 +60,16 @@ Public Module TestDatabase
         End Using
     End Function
 
+    ''' <summary>Runs statements on the library's current database; returns the rows changed.</summary>
+    Public Function Execute(ByVal sql As String) As Integer
+        Using conn As New SqliteConnection("Data Source=" & CurrentFile())
+            conn.Open()
+            Using cmd As New SqliteCommand(sql, conn)
+                Return cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Function
+
     Public Function CurrentFile() As String
         Return IO.File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, DatabaseConnection.SettingsFile))(1)
     End Function
