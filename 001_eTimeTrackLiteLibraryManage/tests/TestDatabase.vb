@@ -52,7 +52,7 @@ Public Module TestDatabase
 
     ''' <summary>Runs a query on the library's current database and returns the first value.</summary>
     Public Function Scalar(ByVal sql As String) As Object
-        Using conn As New SqliteConnection("Data Source=" & CurrentFile())
+        Using conn As New SqliteConnection("Data Source=" & CurrentFile() & ";Journal Mode=WAL")
             conn.Open()
             Using cmd As New SqliteCommand(sql, conn)
                 Return cmd.ExecuteScalar()
@@ -62,7 +62,7 @@ Public Module TestDatabase
 
     ''' <summary>Runs statements on the library's current database; returns the rows changed.</summary>
     Public Function Execute(ByVal sql As String) As Integer
-        Using conn As New SqliteConnection("Data Source=" & CurrentFile())
+        Using conn As New SqliteConnection("Data Source=" & CurrentFile() & ";Journal Mode=WAL")
             conn.Open()
             Using cmd As New SqliteCommand(sql, conn)
                 Return cmd.ExecuteNonQuery()
