@@ -16,13 +16,6 @@ Public Class WorkCodeManagement
             ObjCommand.Parameters.AddWithValue("?", Trim(objWorkCode.WorkCodeName))
             ObjCommand.Parameters.AddWithValue("?", Trim(objWorkCode.Description))
             MyExecuteNonQuery(ObjCommand)
-
-            Dim ObjCommand1 As OleDbCommand = _
-                   New OleDbCommand("Select max(WorkCode) From WorkCodes")
-            Dim objDataReader2 As OleDbDataReader = MyExecuteReader(ObjCommand1)
-            If objDataReader2.Read() Then
-                objWorkCode.WorkCode = objDataReader2(0)
-            End If
         Catch ex As Exception
             objError.Message = ex.Message
         Finally
