@@ -53,11 +53,11 @@ Public Class cdata
                     Dim iCounter, iLen As Integer
 
                     iLen = Request.InputStream.Length
-                    Dim b(iLen) As Byte
+                    Dim b(iLen - 1) As Byte
 
                     iCounter = 0
                     While iCounter < iLen
-                        iCounter = iCounter + Request.InputStream.Read(b, iCounter, 2048)
+                        iCounter = iCounter + Request.InputStream.Read(b, iCounter, iLen - iCounter)
                     End While
 
 
