@@ -449,7 +449,7 @@ Public Class ManualEntryManagement
                 myDRV.Close()
             Else
                 Dim DevLogTb As String = "DeviceLogs_" + objManualEntry.ManualEntryDate.Month.ToString() + "_" + objManualEntry.ManualEntryDate.Year.ToString()
-                Dim myCmdj As OleDbCommand = New OleDbCommand("Select 1 from " & objManualEntry.EntryTableName & "  where  DeviceLogId <>" & objManualEntry.ManualEntryId & " and UserId='" + objManualEntry.UserId + "' and LogDate=#" + objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") + "#")
+                Dim myCmdj As OleDbCommand = New OleDbCommand("Select 1 from DeviceLogs  where  DeviceLogId <>" & objManualEntry.ManualEntryId & " and UserId='" + objManualEntry.UserId + "' and LogDate=#" + objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") + "#")
                 Dim myDRj As OleDbDataReader = MyExecuteReader(myCmdj)
 
                 If myDRj.HasRows Then
@@ -457,7 +457,7 @@ Public Class ManualEntryManagement
                 Else
                     Dim b_Val As Boolean
                     Try
-                        Dim mycmd As OleDbCommand = New OleDbCommand("Select count(1) from " & objManualEntry.EntryTableName & "  where  DeviceLogId <>" & objManualEntry.ManualEntryId & " and UserId='" + objManualEntry.UserId + "' and LogDate=#" + objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") + "#")
+                        Dim mycmd As OleDbCommand = New OleDbCommand("Select count(1) from " & DevLogTb & "  where  DeviceLogId <>" & objManualEntry.ManualEntryId & " and UserId='" + objManualEntry.UserId + "' and LogDate=#" + objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") + "#")
                         MyExecuteScalar(mycmd, b_Val)
                         If b_Val Then
                             b = False

@@ -122,7 +122,7 @@ Public Class ReportManagement
 
             setupDB()
             m_OleDbCommand = New OleDbCommand
-             m_OleDbCommand.CommandText = "select LogDate,  EmployeeId, AttDirection,  EmployeeCode,  EmployeeName, CompanySName, DepartmentSName from " & _
+             m_OleDbCommand.CommandText = "select UserId, LogDate,  EmployeeId, AttDirection,  EmployeeCode,  EmployeeName, CompanySName, DepartmentSName from " & _
                                        " ( " & vw_DeviceLogList & " )  a  where AttDirection <> '' and Logdate <= #" & CheckTime.ToString("yyyy-MM-dd HH:mm") & "# order by Logdate Desc"
             MyFill(m_OleDbCommand, SourceDataSet)
             SourceDataSet.Tables(0).PrimaryKey = New DataColumn() {SourceDataSet.Tables(0).Columns("UserId"), SourceDataSet.Tables(0).Columns("LogDate")}
@@ -134,7 +134,7 @@ Public Class ReportManagement
             TableSuffix = month & "_" & year
             TableSuffix = "DeviceLogs_" & TableSuffix
             str_TableName = vw_DeviceLogList.Replace("DeviceLogs", TableSuffix)
-            m_OleDbCommand.CommandText = "select LogDate,  EmployeeId, AttDirection,  EmployeeCode,  EmployeeName, CompanySName, DepartmentSName from " & _
+            m_OleDbCommand.CommandText = "select UserId, LogDate,  EmployeeId, AttDirection,  EmployeeCode,  EmployeeName, CompanySName, DepartmentSName from " & _
                                       " ( " & str_TableName & " )  a  where AttDirection <> '' and Logdate <= #" & CheckTime.ToString("yyyy-MM-dd HH:mm") & "# order by Logdate Desc"
             If SourceDataSet.Tables(0).Rows.Count <= 0 Then
                 Try
@@ -434,7 +434,7 @@ Public Class ReportManagement
             m_OleDbCommand = New OleDbCommand
 
             m_OleDbCommand.CommandText = "Select * from " _
-         & "(select DeviceLogs.LogDate,DeviceLogs.DeviceId,DeviceLogs.C2 as DC2,DeviceLogs.C3 as DC3,Employees.* from  " _
+         & "(select DeviceLogs.UserId,DeviceLogs.LogDate,DeviceLogs.DeviceId,DeviceLogs.C2 as DC2,DeviceLogs.C3 as DC3,Employees.* from  " _
          & "(DeviceLogs INNER JOIN Employees ON DeviceLogs.UserId=Employees.EmployeeCodeInDevice) )  a where RecordStatus=1 and DeviceId=1 and " & FilterExpression & " order by LogDate Desc"
 
             MyFill(m_OleDbCommand, SourceDataSet)
@@ -448,7 +448,7 @@ Public Class ReportManagement
                 TableSuffix = "DeviceLogs_" & TableSuffix
 
                 m_OleDbCommand.CommandText = "Select * from " _
-                 & "(select DeviceLogs.LogDate,DeviceLogs.DeviceId,DeviceLogs.C2 as DC2,DeviceLogs.C3 as DC3,Employees.* from  " _
+                 & "(select DeviceLogs.UserId,DeviceLogs.LogDate,DeviceLogs.DeviceId,DeviceLogs.C2 as DC2,DeviceLogs.C3 as DC3,Employees.* from  " _
                  & "(DeviceLogs INNER JOIN Employees ON DeviceLogs.UserId=Employees.EmployeeCodeInDevice) )  a where RecordStatus=1 and DeviceId=1 and " & FilterExpression & " order by LogDate Desc"
                 m_OleDbCommand.CommandText = m_OleDbCommand.CommandText.Replace("DeviceLogs", TableSuffix)
 
