@@ -436,7 +436,7 @@ Partial Public Class DeviceManagement
     End Sub
 
     Public Shared Sub GetEmployeeIdByEmployeeDeviceCode(ByVal EmployeeDeviceCode As String, ByRef EmployeeId As Integer)
-        Dim cmd As OleDbCommand = New OleDbCommand("Select EmployeeId  From Employees where EmployeeId= " & EmployeeId & " and EmployeeCodeInDevice=?")
+        Dim cmd As OleDbCommand = New OleDbCommand("Select EmployeeId  From Employees where EmployeeCodeInDevice=?")
         cmd.Parameters.AddWithValue("@EmployeeCodeInDevice", If(EmployeeDeviceCode, ""))
         Dim objReader As OleDbDataReader = DatabaseConnection.MyExecuteReader(cmd)
         If objReader.Read Then

@@ -148,8 +148,8 @@ Partial Public Class DeviceManagement
             oCmd.CommandText = "select Count(DeviceLogId) from  DeviceLogs where LogDate >= #" & Logdate.ToString("yyyy-MM-dd") & " 00:00# and LogDate < #" & Logdate.ToString("yyyy-MM-dd HH:mm:ss") & "# and UserId=?"
             oCmd.Parameters.AddWithValue("@UserId", UserId & "")
             dr = MyExecuteReader(oCmd)
-            ' The monthly table is tried only when the count query returns no row.
-            If dr.Read = True Then
+            ' The monthly table is tried when DeviceLogs holds none of that day's earlier punches.
+            If dr.Read = True AndAlso dr.Item(0) > 0 Then
 
                 TotCount = dr.Item(0)
             Else
