@@ -64,7 +64,7 @@ Public Class AttendenceManagement
                     CmdGetEmployeeDateVal = New OleDbCommand("Update AttendanceLogUpdateDetails set AttendanceOverTime='" & Trim(OverTimeMin) & "',OTPreserved=-1 where EmployeeId=" & ds.Tables(0).Rows(0).Item("EmployeeId").ToString() & " and AttendanceDate=#" & CDate(ds.Tables(0).Rows(0).Item("AttendanceDate").ToString()).ToString("yyyy-MM-dd") & "#")
 
                 Else
-                    CmdGetEmployeeDateVal = New OleDbCommand("Insert Into AttendanceLogUpdateDetails(EmployeeId,AttendanceDate,AttendanceOverTime,OTPreserved) Values('" & ds.Tables(0).Rows(0).Item("EmployeeId").ToString() & "','" & CDate(ds.Tables(0).Rows(0).Item("AttendanceDate").ToString()).ToString("yyyy-MM-dd") & "','" & Trim(OverTimeMin) & "','" & Trim(OverTimeMin) & "')")
+                    CmdGetEmployeeDateVal = New OleDbCommand("Insert Into AttendanceLogUpdateDetails(EmployeeId,AttendanceDate,AttendanceOverTime,OTPreserved) Values('" & ds.Tables(0).Rows(0).Item("EmployeeId").ToString() & "','" & CDate(ds.Tables(0).Rows(0).Item("AttendanceDate").ToString()).ToString("yyyy-MM-dd") & "','" & Trim(OverTimeMin) & "','-1')")
                 End If
                 MyExecuteNonQuery(CmdGetEmployeeDateVal)
                 If IsPreserved Then

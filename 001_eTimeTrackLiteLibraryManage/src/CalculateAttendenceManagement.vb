@@ -187,7 +187,7 @@ Partial Public Class CalculateAttendenceManagement
                 If CheckAttendanceLogExistsNew(istr, EmployeeDataSet, InsertCount) = False Or Recalculate Then
 
 
-                    If (Not Recalculate) Then
+                    If Recalculate Then
                         If InsertCount <> 0 Then
                             objOleExcute.CommandText += InsertCount & ","
                         End If
