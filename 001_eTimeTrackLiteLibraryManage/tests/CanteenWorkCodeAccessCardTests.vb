@@ -1,4 +1,4 @@
-' Jobs 33, 35 and 36 (notes/jobs.md): canteen items, work codes and access cards, each run from its
+' Canteen items, work codes and access cards, each run from its
 ' entry method on a database brought to 6.6 (which holds the seeded item "Snacks", code 1, and work code "0").
 
 Public Class CanteenItemManagementTests

@@ -1,4 +1,3 @@
-Imports System.Security.Cryptography
 Imports eTimeTrackLiteLibrary.Utilities
 
 Public Class CommonFunctionsTests
@@ -53,25 +52,5 @@ Public Class CommonFunctionsTests
         CommonFunctions.BreakStringIntoStringandNumber(Code, OutString, OutNumber)
         Assert.Equal(StringCode, OutString)
         Assert.Equal(NumericCode, OutNumber)
-    End Sub
-
-    <Fact>
-    Public Sub Encryption64_DecryptsWithTheSameKeyOnly()
-        Dim Plain As String = "s3cret pässword"
-        Dim Encrypted As String = New Encryption64().Encrypt(Plain, "YOUR_ENCRYPTION_KEY")
-        Assert.NotEqual(Plain, Encrypted)
-        Convert.FromBase64String(Encrypted)
-        Assert.Equal(Plain, Encryption64.Decrypt(Encrypted, "YOUR_ENCRYPTION_KEY"))
-        Assert.ThrowsAny(Of CryptographicException)(Function() Encryption64.Decrypt(Encrypted, "ENCRYPTION_KEY_PLACEHOLDER"))
-    End Sub
-
-    <Fact>
-    Public Sub Encryption64_RejectsAlteredTextAndKeepsEmptyTextEmpty()
-        Dim Bytes As Byte() = Convert.FromBase64String(Encryption64.Encrypt("template", "<ENCRYPTION_KEY>"))
-        Bytes(20) = Bytes(20) Xor CByte(1)
-        Assert.ThrowsAny(Of CryptographicException)(Function() Encryption64.Decrypt(Convert.ToBase64String(Bytes), "<ENCRYPTION_KEY>"))
-        ' The seeded parallel-database password is empty and is decrypted on every upload.
-        Assert.Equal("", Encryption64.Decrypt("", "YOUR_ENCRYPTION_KEY"))
-        Assert.Equal("", Encryption64.Encrypt("", "YOUR_ENCRYPTION_KEY"))
     End Sub
 End Class

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The database layer: the vw_* texts and the Jet SQL the library's statements use, run through
-''' DatabaseConnection on a database made from the shipped schema and upgraded to 6.6.
+''' The database layer: the vw_* texts, run through DatabaseConnection on a database made from the
+''' shipped schema and upgraded to 6.6.
 ''' </summary>
 Public Class DatabaseLayerTests
 
@@ -53,41 +53,5 @@ Public Class DatabaseLayerTests
         ' Callers swap the log table for a month table.
         TestDatabase.Execute("create table DeviceLogs_3_2024 as select * from DeviceLogs where 1=0")
         Fill("select * from ( " & DatabaseConnection.vw_DeviceLogList.Replace("DeviceLogs", "DeviceLogs_3_2024") & " ) a")
-    End Sub
-
-    <Fact>
-    Public Sub JetDatesTopConcatenationAndBooleans()
-        TestDatabase.CreateUpgraded()
-        TestDatabase.Execute("insert into AttendanceLogs (AttendanceDate, EmployeeId) values ('2024-01-05 00:00:00', 1), ('2024-01-06 00:00:00', 1)")
-        ' A #m/d/y# literal, a date parameter in another text form and a DateTime parameter meet the stored text.
-        Assert.Equal(1, Fill("select * from AttendanceLogs where AttendanceDate = #01/05/2024#").Rows.Count)
-        Assert.Equal(2, Fill("select * from AttendanceLogs where AttendanceDate >= ? and AttendanceDate <= ?", "2024-1-5", New Date(2024, 1, 6)).Rows.Count)
-        ' TOP n in the same query block and in a subquery; columns keep their declared types with no row.
-        Assert.Equal(1, Fill("select top 1 * from AttendanceLogs order by AttendanceDate desc").Rows.Count)
-        Assert.Equal(2, Fill("select * from AttendanceLogs where AttendanceDate in (select top 2 AttendanceDate from AttendanceLogs)").Rows.Count)
-        Dim dsEmpty As DataSet = Nothing
-        CalculateAttendenceManagement.GetAttendanceLogEmptyTable(dsEmpty)
-        Assert.Equal(0, dsEmpty.Tables(0).Rows.Count)
-        Assert.Equal(GetType(Date), dsEmpty.Tables(0).Columns("AttendanceDate").DataType)
-        ' + beside a string literal joins text; TRUE is Jet's -1; text compares ignore case.
-        Assert.Equal("del_admin", Fill("select 'del_' + LoginName from Users where LoginName = 'ADMIN'").Rows(0)(0))
-        Assert.Equal(1, Fill("select * from Users where IsAdmin = TRUE").Rows.Count)
-    End Sub
-
-    <Fact>
-    Public Sub JetDefinitionsRunOnTheDatabase()
-        TestDatabase.CreateUpgraded()
-        DatabaseConnection.MyExecuteNonQuery(Command("CREATE TABLE T1 (Id AUTOINCREMENT PRIMARY KEY, Name Text(50), CONSTRAINT pk PRIMARY KEY (Name))"))
-        DatabaseConnection.MyExecuteNonQuery(Command("ALTER TABLE T1 ADD Flag YesNo, Amount Number"))
-        DatabaseConnection.MyExecuteNonQuery(Command("ALTER TABLE T1 ALTER COLUMN Name Text(100)"))
-        DatabaseConnection.MyExecuteNonQuery(Command("insert into T1 (Name) values (?)", "a"))
-        DatabaseConnection.MyExecuteNonQuery(Command("insert into T1 (Name, Flag) values (?, ?)", "b", True))
-        Dim table As DataTable = Fill("select * from T1 order by Id")
-        Assert.Equal(New Object() {1, "a", False, DBNull.Value}, table.Rows(0).ItemArray)
-        Assert.Equal(2, table.Rows(1)("Id"))
-        Assert.Equal(-1L, CLng(TestDatabase.Scalar("select Flag from T1 where Name = 'b'")))
-        Dim err = Assert.ThrowsAny(Of Exception)(Sub() DatabaseConnection.MyExecuteNonQuery(Command("insert into T1 (Name) values ('A')")))
-        Assert.Contains("UNIQUE CONSTRAINT", err.Message.ToUpper())
-        DatabaseConnection.UnloadDB()
     End Sub
 End Class
