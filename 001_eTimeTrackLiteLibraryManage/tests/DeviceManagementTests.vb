@@ -339,8 +339,11 @@ Public Class DeviceManagementTests
         GetDeviceTransactionStampAndOpStampAndTimeZoneBySerialNumber("SN-B", Stamp, TimeZone, OpStamp, objError)
         Assert.Equal("0 7 330", Stamp & " " & OpStamp & " " & TimeZone)
 
-        TestDatabase.Execute("update Devices set LastLogDownloadDate='2024-03-05 08:30:00' where DeviceId=" & IdA & ";update Devices set LastLogDownloadDate='2024-02-29 17:00:00' where DeviceId=" & IdB)
+        ' A device that has not downloaded yet reads the schema's 1900-01-01.
         Dim LastDate As String = Nothing
+        GetLastLogDownloadDate(IdA, LastDate, objError)
+        Assert.Equal(#1/1/1900#, CDate(LastDate))
+        TestDatabase.Execute("update Devices set LastLogDownloadDate='2024-03-05 08:30:00' where DeviceId=" & IdA & ";update Devices set LastLogDownloadDate='2024-02-29 17:00:00' where DeviceId=" & IdB)
         GetLastLogDownloadDate(IdA, LastDate, objError)
         Assert.Equal(#3/5/2024 8:30:00 AM#, CDate(LastDate))
         GetLastLogDownloadDate(IdB, LastDate, objError)

@@ -110,6 +110,8 @@ Public Class UserManagementTests
         Assert.Equal("1|3,85", Column("select (select group_concat(CompanyId) from UserCompanies where UserId=2)||'|'||(select group_concat(PermissionId) from UserPermissions where UserId=2)"))
         Dim Clerk = Login("clerk", "pw")
         Assert.Equal({"2", "1", "3,85"}, {CStr(Clerk.UserId), Clerk.CompanyIdList, Clerk.PermissionIdList})
+        ' An administrator needs no companies or permissions: the lists are left unset.
+        Assert.Equal(3, Add(New User With {.Login = "boss", .Password = "pw", .RoleName = "Admin", .IsAdmin = True}))
     End Sub
 
     <Fact>

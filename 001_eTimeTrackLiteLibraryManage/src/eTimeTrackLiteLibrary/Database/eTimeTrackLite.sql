@@ -107,7 +107,7 @@ CREATE TABLE Devices (
     IpAddress TEXT COLLATE NOCASE,
     BaudRate TEXT COLLATE NOCASE,
     ComPort TEXT COLLATE NOCASE,
-    LastLogDownloadDate DATETIME
+    LastLogDownloadDate DATETIME DEFAULT '1900-01-01 00:00:00'
 );
 
 CREATE TABLE DeviceLogs (
