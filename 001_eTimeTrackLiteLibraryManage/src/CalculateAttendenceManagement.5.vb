@@ -222,6 +222,14 @@ Partial Public Class CalculateAttendenceManagement
                 End If
             End If
         End If
+        KeepAttendanceLog(objAttendenceLogs, EmployeeDataSet)
+    End Sub
+
+    ''' <summary>
+    ''' Keeps the day in the employee's in-memory AttendanceLogs table, where the next day reads
+    ''' its previous day.
+    ''' </summary>
+    Private Shared Sub KeepAttendanceLog(ByVal objAttendenceLogs As Data.Master.AttendenceLogs, ByVal EmployeeDataSet As DataSet)
         Dim drw As DataRowView
         Dim dv As DataView
         ' The in-memory table is refreshed even when the database write was skipped or the row
@@ -245,6 +253,7 @@ Partial Public Class CalculateAttendenceManagement
         drw("Holiday") = objAttendenceLogs.Holiday
         drw("WeeklyOff") = objAttendenceLogs.WeeklyOff
         drw("Present") = objAttendenceLogs.Present
+        drw("IsOnLeave") = CInt(objAttendenceLogs.IsOnLeave)
         drw.EndEdit()
 
     End Sub

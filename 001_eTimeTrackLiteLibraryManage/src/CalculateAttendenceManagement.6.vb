@@ -248,6 +248,7 @@ Partial Public Class CalculateAttendenceManagement
                 GlobalAttendanceLogsDataset.Tables(0).Rows.Add(newRow)
             Catch ex As Exception
             End Try
+            KeepAttendanceLog(objAttendenceLogs, EmployeeDataSet)
         Catch ex As Exception
 
         End Try

@@ -44,13 +44,13 @@ Public Class AttendanceCalculationTests
     End Sub
 
     ''' <summary>Calculates the week for both employees as a caller does: one GlobalDataSet for the batch.</summary>
-    Private Shared Function Calculate(Optional ByVal RandomCheck As Boolean = False, Optional ByVal Old As Boolean = False) As String
+    Private Shared Function Calculate(Optional ByVal RandomCheck As Boolean = False, Optional ByVal Old As Boolean = False, Optional ByVal Filter As String = "EmployeeId in (1,2)") As String
         Dim GlobalDataSet As DataSet = Nothing, Message As String = ""
         For Each EmployeeId In {1, 2}
             If Old Then
-                Message &= CalculateAttendenceManagement.CalculateEmployeeAttendanceOld(EmployeeId, #3/4/2024#, #3/10/2024#, GlobalDataSet, "EmployeeId in (1,2)")
+                Message &= CalculateAttendenceManagement.CalculateEmployeeAttendanceOld(EmployeeId, #3/4/2024#, #3/10/2024#, GlobalDataSet, Filter)
             Else
-                Message &= CalculateAttendenceManagement.CalculateEmployeeAttendance(EmployeeId, #3/4/2024#, #3/10/2024#, GlobalDataSet, "EmployeeId in (1,2)", True, RandomCheck)
+                Message &= CalculateAttendenceManagement.CalculateEmployeeAttendance(EmployeeId, #3/4/2024#, #3/10/2024#, GlobalDataSet, Filter, True, RandomCheck)
             End If
         Next
         Return Message
@@ -75,12 +75,38 @@ Public Class AttendanceCalculationTests
     <Fact>
     Public Sub CalculateEmployeeAttendance_WritesEachDayOnceAndARecalculationAgrees()
         MakeWeek()
-        Assert.Equal("", Calculate())
+        ' First as a new process's first call (no connection opened, no database type read yet),
+        ' with a filter on an employee column.
+        DatabaseConnection.UnloadDB(True)
+        DatabaseConnection.DBTypeCode = Nothing
+        Assert.Equal("", Calculate(Filter:="CompanyId In (1)"))
         Assert.Equal(Asha, Days(1, "StatusCode"))
         Assert.Equal(Ben, Days(2, "StatusCode"))
         Assert.Equal("", Calculate())
         Assert.Equal(Asha, Days(1, "StatusCode"))
         Assert.Equal(Ben, Days(2, "StatusCode"))
+    End Sub
+
+    <Fact>
+    Public Sub Rules_AWeeklyOffAfterAnAbsentDayIsAbsentOnTheFirstRunAsOnARecalculation()
+        MakeWeek()
+        ' Category 1 marks a weekly off or holiday after an absent day as absent.
+        TestDatabase.Execute("INSERT INTO Employees (EmployeeId,EmployeeName,EmployeeCode,CompanyId,DepartmentId,CategoryId,DOJ,EmployeeCodeInDevice,StringCode,NumericCode,RecordStatus) VALUES " &
+            "(3,'Cai','3',1,1,1,'2024-01-01 00:00:00','3','',3,1);" &
+            "INSERT INTO EmployeeShift (EmployeeId,ShiftId,FromDate,ToDate) VALUES (3,5,'2024-01-01 00:00:00','2024-12-31 00:00:00');")
+        Const Cai As String = "A|A|A|A|A|A|A"
+        For Each Old In {False, True, False}
+            If Old Then
+                Assert.Equal("", CalculateAttendenceManagement.CalculateEmployeeAttendanceOld(3, #3/4/2024#, #3/10/2024#, Nothing, "EmployeeId in (3)"))
+            Else
+                Assert.Equal("", CalculateAttendenceManagement.CalculateEmployeeAttendance(3, #3/4/2024#, #3/10/2024#, Nothing, "EmployeeId in (3)"))
+            End If
+            Assert.Equal(Cai, Days(3, "StatusCode"))
+        Next
+        ' Marked only between two absent days, on a first run: the period's last day stays a weekly off.
+        TestDatabase.Execute("UPDATE Categories SET MarkWOandHAsAbsent=0 WHERE CategoryId=1; DELETE FROM AttendanceLogs")
+        Assert.Equal("", CalculateAttendenceManagement.CalculateEmployeeAttendance(3, #3/4/2024#, #3/10/2024#, Nothing, "EmployeeId in (3)"))
+        Assert.Equal("A|A|A|A|A|A|WO", Days(3, "StatusCode"))
     End Sub
 
     <Fact>
@@ -213,11 +239,13 @@ Public Class AttendanceCalculationTests
     <Fact>
     Public Sub WorkCodeLogs_GiveTheWorkCodesAndTheirPunches()
         MakeWeek()
+        ' Stored first, a code other than 0 must not hide the 0s after it.
+        TestDatabase.Execute("UPDATE DeviceLogs_3_2024 SET WorkCode='10' WHERE DeviceLogId=(SELECT min(DeviceLogId) FROM DeviceLogs_3_2024)")
         Dim Codes As New ArrayList, ds As New DataSet, objError As New ErrorObj
         WorkCodeManagement.GetDistinctWorkCodeFromDevicelogs(Codes, "EmployeeId in (1,2)", objError, "2024-03-04", "2024-03-10")
         WorkCodeManagement.GetLogsforWorkCodeAttCalculation(ds, "WorkCode='7'", objError, "2024-03-04", "2024-03-10")
         Assert.Equal("", objError.Message)
-        Assert.Equal("0|7", String.Join("|", Codes.ToArray()))
+        Assert.Equal("0|10|7", String.Join("|", Codes.ToArray()))
         Assert.Equal(2, ds.Tables(0).Rows.Count)
         Assert.Equal("2", ds.Tables(0).DefaultView(0)("UserId"))
     End Sub
