@@ -169,6 +169,8 @@ Public Class AttendenceManagement
 
         Catch ex As Exception
             varErrorObj.Message = ex.Message
+        Finally
+            UnloadDB(False)
         End Try
     End Sub
 
@@ -227,6 +229,8 @@ Public Class AttendenceManagement
             End While
         Catch ex As Exception
             varErrorObj.Message = ex.Message
+        Finally
+            UnloadDB(False)
         End Try
     End Sub
 

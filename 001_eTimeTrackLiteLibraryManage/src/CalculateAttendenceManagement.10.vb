@@ -103,6 +103,7 @@ Partial Public Class CalculateAttendenceManagement
             While (mean = True)
                 objOLEDBCommand = New OleDbCommand("delete FROM DeviceLogs WHERE DeviceLogId   in (SELECT     Min(b.DeviceLogId) FROM   (SELECT     UserId, LogDate FROM(SELECT     COUNT(1) AS S, UserId, LogDate FROM          DeviceLogs where " & FilterExpression & "  GROUP BY UserId, LogDate  ) a WHERE      S <> 1) a LEFT OUTER JOIN DeviceLogs b ON a.UserId = b.UserId AND a.LogDate = b.LogDate GROUP BY b.UserId,b.LogDate)")
                 objOleDbDataReader = MyExecuteReader(objOLEDBCommand)
+                Dim Deleted As Integer = objOleDbDataReader.RecordsAffected
                 Dim dtstr As Date
                 dtstr = FromDate
                 'Next the Query for Months Databases
@@ -115,14 +116,15 @@ Partial Public Class CalculateAttendenceManagement
                     MonthYearstr = mnthstr & "_" & yaerstr
                     qur = "DeviceLogs_" + MonthYearstr
                     Try
-                        objOLEDBCommand = New OleDbCommand("delete FROM " + qur + " WHERE DeviceLogId   in (SELECT     Min(b.DeviceLogId) FROM   (SELECT     UserId, LogDate FROM(SELECT     COUNT(1) AS S, UserId, LogDate FROM          DeviceLogs where " & FilterExpression & "  GROUP BY UserId, LogDate  ) a WHERE      S <> 1) a LEFT OUTER JOIN " + qur + " b ON a.UserId = b.UserId AND a.LogDate = b.LogDate GROUP BY b.UserId,b.LogDate)")
+                        objOLEDBCommand = New OleDbCommand("delete FROM " + qur + " WHERE DeviceLogId   in (SELECT     Min(b.DeviceLogId) FROM   (SELECT     UserId, LogDate FROM(SELECT     COUNT(1) AS S, UserId, LogDate FROM          " + qur + " where " & FilterExpression & "  GROUP BY UserId, LogDate  ) a WHERE      S <> 1) a LEFT OUTER JOIN " + qur + " b ON a.UserId = b.UserId AND a.LogDate = b.LogDate GROUP BY b.UserId,b.LogDate)")
                         objOleDbDataReader = MyExecuteReader(objOLEDBCommand)
+                        Deleted += objOleDbDataReader.RecordsAffected
                     Catch ex As Exception
 
                     End Try
                     dtstr = dtstr.AddMonths(1)
                 End While
-                If (objOleDbDataReader.RecordsAffected = 0) Then
+                If (Deleted = 0) Then
                     mean = False
                 End If
             End While

@@ -118,7 +118,7 @@ Partial Public Class CalculateAttendenceManagement
 
             Dim FilterExpressiontemp As String = FilterExpression
             If (FilterExpressiontemp.Contains("ShiftId In")) Then
-                Dim shiftRegex As New Regex("ShiftId In(.*\))")
+                Dim shiftRegex As New Regex("\s+and\s+ShiftId In\s*\([^)]*\)|ShiftId In\s*\([^)]*\)(\s+and\s+)?", RegexOptions.IgnoreCase)
                 FilterExpressiontemp = shiftRegex.Replace(FilterExpressiontemp, "")
             End If
 
@@ -147,7 +147,7 @@ Partial Public Class CalculateAttendenceManagement
                 MyTableFill(sqlComm1, GlobalDataSet.Tables("ShiftGroupShifts"))
 
                 GlobalDataSet.Tables("EmployeeShift").PrimaryKey() = New DataColumn() {GlobalDataSet.Tables("EmployeeShift").Columns("EmployeeId"), GlobalDataSet.Tables("EmployeeShift").Columns("ShiftId"), GlobalDataSet.Tables("EmployeeShift").Columns("FromDate"), GlobalDataSet.Tables("EmployeeShift").Columns("ToDate")}
-                GlobalDataSet.Tables("Departmentshift").PrimaryKey() = New DataColumn() {GlobalDataSet.Tables("EmployeeShift").Columns("DepartmentId"), GlobalDataSet.Tables("EmployeeShift").Columns("ShiftId"), GlobalDataSet.Tables("EmployeeShift").Columns("FromDate"), GlobalDataSet.Tables("EmployeeShift").Columns("ToDate")}
+                GlobalDataSet.Tables("Departmentshift").PrimaryKey() = New DataColumn() {GlobalDataSet.Tables("Departmentshift").Columns("DepartmentId"), GlobalDataSet.Tables("Departmentshift").Columns("ShiftId"), GlobalDataSet.Tables("Departmentshift").Columns("FromDate"), GlobalDataSet.Tables("Departmentshift").Columns("ToDate")}
             End If
 
             sqlComm1.CommandText = "Select * from  EmpShiftFromRosters  where ShiftDate  >= #" & DateAdd(DateInterval.Day, -1, CType(FromDate, Date)).ToString("yyyy-MM-dd") & " # and ShiftDate <= #" & DateAdd(DateInterval.Day, 1, CType(ToDate, Date)).ToString("yyyy-MM-dd") & "#"

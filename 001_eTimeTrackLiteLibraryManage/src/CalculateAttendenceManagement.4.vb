@@ -91,7 +91,7 @@ Partial Public Class CalculateAttendenceManagement
             ' present.
             If ((CInt(PreDaylogRecordDataview.Item(0)("Weeklyoff")) = 1 Or CInt(PreDaylogRecordDataview.Item(0)("Holiday")) = 1) And CDbl(PreDaylogRecordDataview.Item(0)("present")) = 0) Then ObjAttendanceLog.IsPreDayMarkAsAbsent = True Else ObjAttendanceLog.IsPreDayMarkAsAbsent = False
         End If
-        Dim LogrecordDataview As New DataView(LocalDataset.Tables("LogRecords"), "(logDate > #" & PrevDayEndTime.ToString("yyyy-MM-dd HH:mm:ss") & "# and logDate <= #" & CDate(ObjAttendanceLog.AttendanceDate & " 23:59:59 ").ToString("yyyy-MM-dd HH:mm") & "#) and (Direction='in' or Direction='' )", "LogDate asc", DataViewRowState.CurrentRows)
+        Dim LogrecordDataview As New DataView(LocalDataset.Tables("LogRecords"), "(logDate > #" & PrevDayEndTime.ToString("yyyy-MM-dd HH:mm:ss") & "# and logDate <= #" & CDate(ObjAttendanceLog.AttendanceDate & " 23:59:59 ").ToString("yyyy-MM-dd HH:mm:ss") & "#) and (Direction='in' or Direction='' )", "LogDate asc", DataViewRowState.CurrentRows)
 
         If LogrecordDataview.Count > 0 Then
             ' The view is sorted by LogDate ascending, so row 0 is the earliest in-punch or
@@ -159,7 +159,7 @@ Partial Public Class CalculateAttendenceManagement
                     Catch erryOnholiday
                     End Try
                     If holiday <> "" Then
-                        If LocalDataset.Tables("HolidayDetails").Rows(holirowitem).Item("HolidayGroups").ToString.Contains(holigroupid) Then
+                        If Array.IndexOf(Split(Replace(holiday, " ", ""), ","), CStr(holigroupid)) >= 0 Then
 
                             ObjAttendanceLog.Holiday = 1
                             Exit While

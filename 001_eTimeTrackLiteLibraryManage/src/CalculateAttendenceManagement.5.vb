@@ -148,7 +148,7 @@ Partial Public Class CalculateAttendenceManagement
         End If
 
         'Updating Absent for PreDay 
-        If objAttendenceLogs.IsPreDayMarkAsAbsent And objAttendenceLogs.Absent > 0 And Not CBool(objAttendenceLogs.IsOnLeave) And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 Then
+        If objAttendenceLogs.IsPreDayMarkAsAbsent And objAttendenceLogs.Absent > 0 And Not CBool(objAttendenceLogs.IsOnLeave) And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 And objAttendenceLogs.AttendanceDate >= objAttendenceLogs.DOJ And objAttendenceLogs.AttendanceDate <= objAttendenceLogs.DOR Then
             ' Walks back one day at a time. Each unworked weekly off or holiday becomes
             ' Absent. The walk stops at a missing row, a worked day or a regular day.
             Dim bool As Boolean = True
@@ -176,7 +176,7 @@ Partial Public Class CalculateAttendenceManagement
         End If
         ' Only applies when the other two off-day rules are off. It needs a full absence
         ' (Absent = 1), while the pass above accepts any Absent above 0.
-        If objAttendenceLogs.IsMarkAsAbsentIfBothPreAndSuffixDayAbsent And Not objAttendenceLogs.IsPreDayMarkAsAbsent And Not objAttendenceLogs.MarkWOandHAsAbsent Then
+        If objAttendenceLogs.IsMarkAsAbsentIfBothPreAndSuffixDayAbsent And Not objAttendenceLogs.IsPreDayMarkAsAbsent And Not objAttendenceLogs.MarkWOandHAsAbsent And objAttendenceLogs.AttendanceDate >= objAttendenceLogs.DOJ And objAttendenceLogs.AttendanceDate <= objAttendenceLogs.DOR Then
             If objAttendenceLogs.Absent = 1 And Not CBool(objAttendenceLogs.IsOnLeave) And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 Then
                 ' Collects the ids of consecutive unworked off days going back. They are
                 ' marked Absent only if the regular day before the run was absent and not on

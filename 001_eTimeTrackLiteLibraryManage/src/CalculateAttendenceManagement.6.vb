@@ -155,7 +155,7 @@ Partial Public Class CalculateAttendenceManagement
             ' Walks back from an absent working day over consecutive unworked weekly offs and
             ' holidays and turns each into Absent. It stops at the first day that is missing, is
             ' worked, or is a normal day. Absent > 0 also lets half-day absences trigger it.
-            If objAttendenceLogs.IsPreDayMarkAsAbsent And objAttendenceLogs.Absent > 0 And Not CBool(objAttendenceLogs.IsOnLeave) And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 Then
+            If objAttendenceLogs.IsPreDayMarkAsAbsent And objAttendenceLogs.Absent > 0 And Not CBool(objAttendenceLogs.IsOnLeave) And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 And objAttendenceLogs.AttendanceDate >= objAttendenceLogs.DOJ And objAttendenceLogs.AttendanceDate <= objAttendenceLogs.DOR Then
                 Dim FindPrevday As Boolean = True
                 Dim PreDaydate As Date = DateAdd(DateInterval.Day, -1, objAttendenceLogs.AttendanceDate)
                 Dim prvDayAtt As DataRow = Nothing
@@ -195,13 +195,14 @@ Partial Public Class CalculateAttendenceManagement
             End If
             ' Applies only when neither the weekly-off rule nor the previous-day rule is on, and
             ' only for a full absence (Absent exactly 1).
-            If objAttendenceLogs.IsMarkAsAbsentIfBothPreAndSuffixDayAbsent And Not objAttendenceLogs.IsPreDayMarkAsAbsent And Not objAttendenceLogs.MarkWOandHAsAbsent Then
+            If objAttendenceLogs.IsMarkAsAbsentIfBothPreAndSuffixDayAbsent And Not objAttendenceLogs.IsPreDayMarkAsAbsent And Not objAttendenceLogs.MarkWOandHAsAbsent And objAttendenceLogs.AttendanceDate >= objAttendenceLogs.DOJ And objAttendenceLogs.AttendanceDate <= objAttendenceLogs.DOR Then
                 If objAttendenceLogs.Absent = 1 And Not CBool(objAttendenceLogs.IsOnLeave) And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 Then
                     Dim FindPrevday As Boolean = True
                     Dim PreDaydate As Date = DateAdd(DateInterval.Day, -1, objAttendenceLogs.AttendanceDate)
                     Dim PrevdayIsAbsent As String = ""
                     Dim PrevdayIsAbsentOnLeave As Boolean = False
                     Dim PrvDayAtt As DataRow = Nothing
+                    Dim OffDays As New List(Of Date)
                     Do While (1)
                         PrvDayAtt = Nothing
                         PrvDayAtt = GetAttendanceDetail(PreDaydate.ToString("yyyy-MM-dd"), GlobalAttendanceLogsDataset.Tables(0), objAttendenceLogs.EmployeeId.ToString, EmployeeDataSet.Tables("AttendanceLogs"))
@@ -211,18 +212,7 @@ Partial Public Class CalculateAttendenceManagement
                         End If
                         If CInt(PrvDayAtt("Weeklyoff")) = 1 Or CInt(PrvDayAtt("Holiday")) = 1 Then
                             If CDbl(PrvDayAtt("Present")) = 0 Then
-                                Dim TempPrvDayAtt As DataRow = Nothing
-                                TempPrvDayAtt = GetTempAttendanceDetail(PreDaydate.ToString("yyyy-MM-dd"), GlobalAttendanceLogsDataset.Tables(0), objAttendenceLogs.EmployeeId.ToString)
-                                If TempPrvDayAtt Is Nothing Then
-                                    cmd.CommandText = "Update AttendanceLogs set  Status='Absent' , StatusCode='A' , Absent=1 , Weeklyoff=0, Holiday=0 where AttendanceLogId= " & CInt(PrvDayAtt("AttendanceLogId"))
-                                    MyExecuteNonQuery(cmd)
-                                Else
-                                    TempPrvDayAtt("Status") = "Absent"
-                                    TempPrvDayAtt("StatusCode") = "A"
-                                    TempPrvDayAtt("Absent") = 1
-                                    TempPrvDayAtt("Weeklyoff") = 0
-                                    TempPrvDayAtt("Holiday") = 0
-                                End If
+                                OffDays.Add(PreDaydate)
                                 PreDaydate = DateAdd(DateInterval.Day, -1, PreDaydate)
                             Else
                                 FindPrevday = False
@@ -237,6 +227,25 @@ Partial Public Class CalculateAttendenceManagement
                             Exit Do
                         End If
                     Loop
+                    ' The off days are marked only when the regular day before them was absent
+                    ' and not on leave.
+                    If PrevdayIsAbsentOnLeave Then
+                        For Each PreDaydate In OffDays
+                            PrvDayAtt = GetAttendanceDetail(PreDaydate.ToString("yyyy-MM-dd"), GlobalAttendanceLogsDataset.Tables(0), objAttendenceLogs.EmployeeId.ToString, EmployeeDataSet.Tables("AttendanceLogs"))
+                            Dim TempPrvDayAtt As DataRow = Nothing
+                            TempPrvDayAtt = GetTempAttendanceDetail(PreDaydate.ToString("yyyy-MM-dd"), GlobalAttendanceLogsDataset.Tables(0), objAttendenceLogs.EmployeeId.ToString)
+                            If TempPrvDayAtt Is Nothing Then
+                                cmd.CommandText = "Update AttendanceLogs set  Status='Absent' , StatusCode='A' , Absent=1 , Weeklyoff=0, Holiday=0 where AttendanceLogId= " & CInt(PrvDayAtt("AttendanceLogId"))
+                                MyExecuteNonQuery(cmd)
+                            Else
+                                TempPrvDayAtt("Status") = "Absent"
+                                TempPrvDayAtt("StatusCode") = "A"
+                                TempPrvDayAtt("Absent") = 1
+                                TempPrvDayAtt("Weeklyoff") = 0
+                                TempPrvDayAtt("Holiday") = 0
+                            End If
+                        Next
+                    End If
 
                 End If
             End If

@@ -74,7 +74,7 @@ Partial Public Class CalculateAttendenceManagement
             While i < objAttendanceLog.LogRecords.Count
                 ' At the first punch after shift end, an "in" before it gets a synthetic "in"
                 ' at shift end so overtime counts from shift end. When that earlier punch is
-                ' an "out", the punch at x is not added.
+                ' an "out", the punch at x is added alone.
                 If i = x Then
                     If i > 0 Then
                         If objAttendanceLog.LogRecords(i - 1).direction = "in" Then
@@ -84,6 +84,8 @@ Partial Public Class CalculateAttendenceManagement
                             objshiftLogs.Direction = "in"
                             objshiftLogs.DeviceSName = "SE"
                             arlAfter.Add(objshiftLogs)
+                            arlAfter.Add(objAttendanceLog.LogRecords(i))
+                        Else
                             arlAfter.Add(objAttendanceLog.LogRecords(i))
                         End If
                     End If
@@ -195,7 +197,7 @@ Partial Public Class CalculateAttendenceManagement
         BeginTime = objAttendanceLog.FirstPunch
         EndTime = DateAdd(DateInterval.Minute, 1440 - PunchBeginDuration, ObjShift.ShiftBeginDateTime)
         Dim NextDayShiftId As Integer = GetEmployeeAssignedShift(GlobalDataset, LocalDataset, DateAdd(DateInterval.Day, 1, objAttendanceLog.AttendanceDate), objAttendanceLog.EmployeeId)
-        If Not NextDayShiftId = 0 Or Not NextDayShiftId = 1 Then
+        If Not NextDayShiftId = 0 And Not NextDayShiftId = 1 Then
             Dim dsShiftDetails As New DataView(GlobalDataset.Tables("ShiftDetails"), "ShiftId= " & NextDayShiftId, "", DataViewRowState.CurrentRows)
             If dsShiftDetails.Count > 0 Then
                 Dim NextDate As DateTime = DateAdd(DateInterval.Day, 1, objAttendanceLog.AttendanceDate)

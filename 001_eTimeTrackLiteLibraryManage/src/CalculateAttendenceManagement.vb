@@ -215,6 +215,7 @@ Partial Public Class CalculateAttendenceManagement
 
             If dsAttendanceLogs.Tables(0).Rows.Count > 0 Then
                 InsertInToAttendanceLogs(dsAttendanceLogs, objError, objOleExcute, FromDate, ToDate, EmployeeDataSet)
+                Message = objError.Message
             End If
 
 

@@ -115,6 +115,10 @@ Partial Public Class DeviceManagement
                 objEmployee.DOC = "1900-01-01"
                 objEmployee.DOR = "3000-01-01"
                 EmployeeManagement.AddEmployee(objEmployee, objErrorObj)
+                If objErrorObj.Message <> "" Then
+                    objError.Message = objErrorObj.Message
+                    Exit Sub
+                End If
                 setupDB()
                 Dim objSqlCommand1 As New OleDbCommand("Select max(EmployeeId) From Employees where  RecordStatus=1")
                 objSqlDataReader = MyExecuteReader(objSqlCommand1)

@@ -33,21 +33,28 @@ Partial Public Class DeviceManagement
                 If ObjOleDbDataReader(0).ToString = 0 Then
                     Dim ObjOleDbCommand2 As OleDbCommand
                     strSql = "Insert Into ParallelDatabaseDetails(DatabaseName,DatabasePassword,DatabaseType,DatabaseUserName,Direction,EmployeeCode,IsReservedField1,IsReservedField2,LogDate,Port,ReservedField1,ReservedField1Value,ReservedField2,ReservedField2Value,Service,ServerName,TableName,WorkCode,IsParallelDatabaseDowload) " & _
-                       "values('" & ObjParallelDatabaseDetails.DatabaseName & "','" & ObjParallelDatabaseDetails.DatabasePassword & "','" & ObjParallelDatabaseDetails.DatabaseType & "','" & ObjParallelDatabaseDetails.DatabaseUserName & "','" & _
-                       ObjParallelDatabaseDetails.Direction & "','" & ObjParallelDatabaseDetails.EmployeeCode & "'," & ObjParallelDatabaseDetails.IsReservedField1 & "," & ObjParallelDatabaseDetails.IsReservedField2 & ",'" & _
-                       ObjParallelDatabaseDetails.LogDate & "','" & ObjParallelDatabaseDetails.Port & "','" & ObjParallelDatabaseDetails.ReservedField1 & "','" & ObjParallelDatabaseDetails.ReservedField1Value & "','" & ObjParallelDatabaseDetails.ReservedField2 & "'," & _
-                      "'" & ObjParallelDatabaseDetails.ReservedField2Value & "','" & ObjParallelDatabaseDetails.Service & "','" & ObjParallelDatabaseDetails.ServerName & "','" & ObjParallelDatabaseDetails.TableName & "','" & ObjParallelDatabaseDetails.WorkCode & "'," & ObjParallelDatabaseDetails.IsParallelDatabaseDowload & ")"
+                       "values(?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
 
                     ObjOleDbCommand2 = New OleDbCommand(strSql)
+                    With ObjParallelDatabaseDetails
+                        For Each Value As Object In New Object() {.DatabaseName, .DatabasePassword, .DatabaseType, .DatabaseUserName, .Direction, .EmployeeCode, .IsReservedField1, .IsReservedField2, .LogDate, .Port, .ReservedField1, .ReservedField1Value, .ReservedField2, .ReservedField2Value, .Service, .ServerName, .TableName, .WorkCode, .IsParallelDatabaseDowload}
+                            ObjOleDbCommand2.Parameters.AddWithValue("?", If(Value, ""))
+                        Next
+                    End With
                     MyExecuteNonQuery(ObjOleDbCommand2)
 
                 Else
                     Dim ObjOleDbCommand3 As OleDbCommand
-                    strSql = "Update ParallelDatabaseDetails set DatabaseName = '" & ObjParallelDatabaseDetails.DatabaseName & "', DatabasePassword='" & ObjParallelDatabaseDetails.DatabasePassword & "',DatabaseType='" & ObjParallelDatabaseDetails.DatabaseType & "',DatabaseUserName='" & ObjParallelDatabaseDetails.DatabaseUserName & "',Direction='" & ObjParallelDatabaseDetails.Direction & "',EmployeeCode='" & ObjParallelDatabaseDetails.EmployeeCode & "',IsReservedField1=" & _
-                        ObjParallelDatabaseDetails.IsReservedField1 & ",IsReservedField2= " & ObjParallelDatabaseDetails.IsReservedField2 & ",LogDate= '" & ObjParallelDatabaseDetails.LogDate & "',Port = '" & ObjParallelDatabaseDetails.Port & "',ReservedField1='" & ObjParallelDatabaseDetails.ReservedField1 & "',ReservedField1Value='" & ObjParallelDatabaseDetails.ReservedField1Value & "', ReservedField2='" & ObjParallelDatabaseDetails.ReservedField2 & "',ReservedField2Value='" & _
-                        ObjParallelDatabaseDetails.ReservedField2Value & "',ServerName='" & ObjParallelDatabaseDetails.ServerName & "',Service='" & ObjParallelDatabaseDetails.Service & "',TableName='" & ObjParallelDatabaseDetails.TableName & "',WorkCode='" & ObjParallelDatabaseDetails.WorkCode & "',IsParallelDatabaseDowload=" & ObjParallelDatabaseDetails.IsParallelDatabaseDowload
+                    strSql = "Update ParallelDatabaseDetails set DatabaseName = ?, DatabasePassword=?,DatabaseType=?,DatabaseUserName=?,Direction=?,EmployeeCode=?,IsReservedField1=" & _
+                        "?,IsReservedField2= ?,LogDate= ?,Port = ?,ReservedField1=?,ReservedField1Value=?, ReservedField2=?,ReservedField2Value=" & _
+                        "?,ServerName=?,Service=?,TableName=?,WorkCode=?,IsParallelDatabaseDowload=?"
 
                     ObjOleDbCommand3 = New OleDbCommand(strSql)
+                    With ObjParallelDatabaseDetails
+                        For Each Value As Object In New Object() {.DatabaseName, .DatabasePassword, .DatabaseType, .DatabaseUserName, .Direction, .EmployeeCode, .IsReservedField1, .IsReservedField2, .LogDate, .Port, .ReservedField1, .ReservedField1Value, .ReservedField2, .ReservedField2Value, .ServerName, .Service, .TableName, .WorkCode, .IsParallelDatabaseDowload}
+                            ObjOleDbCommand3.Parameters.AddWithValue("?", If(Value, ""))
+                        Next
+                    End With
                     MyExecuteNonQuery(ObjOleDbCommand3)
                 End If
 
@@ -212,11 +219,13 @@ Partial Public Class DeviceManagement
         Catch ex As Exception
             objError.Message = ex.Message
         Finally
-            CommandObj.Dispose()
-            If Not ConnectionObj.State = ConnectionState.Closed Then
-                ConnectionObj.Close()
+            If ConnectionObj IsNot Nothing Then
+                CommandObj.Dispose()
+                If Not ConnectionObj.State = ConnectionState.Closed Then
+                    ConnectionObj.Close()
+                End If
+                ConnectionObj.Dispose()
             End If
-            ConnectionObj.Dispose()
         End Try
     End Sub
 

@@ -496,12 +496,12 @@ Partial Public Class DeviceManagement
                         objOleDbCommand1.CommandType = CommandType.Text
                         objOleDbCommand1.Connection = objOleDbConnection
                         objOleDbCommand.Dispose()
-                        objOleDbDataReader3.Close()
                         objOleDbCommand1.CommandText = DatabaseConnection.RefineQueryForWeb(objOleDbCommand1.CommandText, objOleDbConnection)
                         objOleDbCommand1.ExecuteNonQuery()
                         objOleDbCommand1.Dispose()
 
                     Loop
+                    objOleDbDataReader3.Close()
 
                     ' The device's LastLogDownloadDate is set to the punch's own log date, not to
                     ' DownloadDate. This happens only when a row was inserted, never for a

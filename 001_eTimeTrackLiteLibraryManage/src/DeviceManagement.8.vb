@@ -42,8 +42,7 @@ Partial Public Class DeviceManagement
                 Dim strDataOfaColumn As String() = strLines(line).Split(vbTab)
 
                 ' Empty pieces and LF-only pieces have fewer than two fields and are skipped.
-                ' Field 2 is read below without a guard, so a line with exactly two fields ends
-                ' the whole upload through the outer handler.
+                ' A line with exactly two fields has no punch direction and is stored as out.
                 If strDataOfaColumn.Length > 1 Then
 
                     deviceLog = New DeviceLogs()
@@ -59,7 +58,7 @@ Partial Public Class DeviceManagement
                     deviceLog.LogDateInString = CDate(strDataOfaColumn(1)).ToString("yyyy-MM-dd HH:mm:ss")
 
 
-                    PunchDirectionId = strDataOfaColumn(2)
+                    PunchDirectionId = If(strDataOfaColumn.Length > 2, strDataOfaColumn(2), "")
                     deviceLog.PunchDirectionId = PunchDirectionId
 
                     ' Only the exact text "0" counts as in. Anything else, including blank or
@@ -333,6 +332,8 @@ Partial Public Class DeviceManagement
                         Else
                             objErrorObj = New ErrorObj()
                             objErrorObj.Message = "AddDeviceLogsToDB Web: " & ex.Message
+                            Conn.Close()
+                            Conn.Dispose()
                             Exit Sub
                         End If
                     End Try
@@ -381,15 +382,13 @@ Partial Public Class DeviceManagement
 
         Try
             stringValues = "Insert Into " + param.TableName + "("
-            Dim stringSelect As String = "Select 1 from " + param.TableName
+            Dim stringSelect As String = "Select 1 from " + param.TableName + " where 1=1"
 
             Dim objErrorObj1 As ErrorObj = New ErrorObj()
 
             If param.EmployeeCode <> "" Then
                 stringValues = stringValues + param.EmployeeCode & ","
-                ' Later clauses are joined with "and", so they rely on the where clause added
-                ' here.
-                stringSelect = stringSelect + " where " + param.EmployeeCode + "=" + objDeviceLogs.DeviceEmpCode
+                stringSelect = stringSelect + " and " + param.EmployeeCode + "=" + objDeviceLogs.DeviceEmpCode
             End If
             If param.LogDateTime <> "" Then
                 stringValues = stringValues + param.LogDateTime & ","

@@ -32,7 +32,8 @@ Public Class ManualEntryManagement
                     Try
                         MyExecuteScalar(mycmd, blnLog)
                         If Not blnLog Then
-                            Dim mycmdi As OleDbCommand = New OleDbCommand("Insert into " & DevLogTb & "(DeviceId,LogDate,UserId,Direction,DownloadDate,WorkCode,C2,C3) values(" & (objManualEntry.DeviceId).ToString() & ",'" & objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") & "','" & objManualEntry.EmployeeList(i) & "','" & objManualEntry.Direction & "','" & Now.ToString("yyyy-MM-dd HH:mm") & "','" & objManualEntry.WorkCode & "','" & objManualEntry.EntryBy & "','" & objManualEntry.EntryStatus & "')")
+                            Dim mycmdi As OleDbCommand = New OleDbCommand("Insert into " & DevLogTb & "(DeviceId,LogDate,UserId,Direction,DownloadDate,WorkCode,C2,C3) values(" & (objManualEntry.DeviceId).ToString() & ",'" & objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") & "',?,?,'" & Now.ToString("yyyy-MM-dd HH:mm") & "',?,?,?)")
+                            AddPunchParameters(mycmdi, objManualEntry.EmployeeList(i), objManualEntry, True)
                             MyExecuteNonQuery(mycmdi)
                         End If
 
@@ -128,7 +129,8 @@ Public Class ManualEntryManagement
 
                         Finally
                             Dim mycmdi As OleDbCommand = New OleDbCommand
-                            mycmdi = New OleDbCommand("Insert into " & DevLogTb & "(DeviceId,LogDate,UserId,Direction,DownloadDate,WorkCode,C2,C3) values(" & (objManualEntry.DeviceId).ToString() & ",'" & objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") & "','" & objManualEntry.EmployeeList(i) & "','" & objManualEntry.Direction & "','" & Now.ToString("yyyy-MM-dd HH:mm") & "','" & objManualEntry.WorkCode & "','" & objManualEntry.EntryBy & "','" & objManualEntry.EntryStatus & "')")
+                            mycmdi = New OleDbCommand("Insert into " & DevLogTb & "(DeviceId,LogDate,UserId,Direction,DownloadDate,WorkCode,C2,C3) values(" & (objManualEntry.DeviceId).ToString() & ",'" & objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") & "',?,?,'" & Now.ToString("yyyy-MM-dd HH:mm") & "',?,?,?)")
+                            AddPunchParameters(mycmdi, objManualEntry.EmployeeList(i), objManualEntry, True)
                             MyExecuteNonQuery(mycmdi)
 
                         End Try
@@ -381,7 +383,7 @@ Public Class ManualEntryManagement
             Dim strSqlLogDetails As String = vw_DeviceLogList.Replace("DeviceLogs", DeviceTable)
 
 
-            strSQL = "select a.*,'DeviceLogs' as TableName from  ( " + vw_DeviceLogList + " )  a  where  CompanyId in (" + CompanyIdList + " ) and " + FilterExperession + " and LogDate >= #" & CDate(dt_FromDate) & " 00:00# and LogDate <= #" & dt_Todate.ToString("yyyy-MM-dd") & " 23:59:59#  order by Logdate desc"
+            strSQL = "select a.*,'DeviceLogs' as TableName from  ( " + vw_DeviceLogList + " )  a  where  CompanyId in (" + CompanyIdList + " ) and " + FilterExperession + " and LogDate >= #" & dt_FromDate.ToString("yyyy-MM-dd") & " 00:00# and LogDate <= #" & dt_Todate.ToString("yyyy-MM-dd") & " 23:59:59#  order by Logdate desc"
 
             mycmd = New OleDbCommand
             mycmd.CommandText = strSQL
@@ -471,11 +473,23 @@ Public Class ManualEntryManagement
 
             Return b
         Catch ex As Exception
-            Return ex.Message
+            Throw
         Finally
             UnloadDB(False)
         End Try
     End Function
+
+    ''' <summary>Binds the ? markers of a punch insert in their order: the user id, direction and work
+    ''' code, then, for an entry that records them, who entered it and its status.</summary>
+    Private Shared Sub AddPunchParameters(ByVal mycmd As OleDbCommand, ByVal UserId As Object, ByVal objManualEntry As ManualEntry, ByVal WithEntry As Boolean)
+        mycmd.Parameters.AddWithValue("?", CStr(UserId) & "")
+        mycmd.Parameters.AddWithValue("?", objManualEntry.Direction & "")
+        mycmd.Parameters.AddWithValue("?", objManualEntry.WorkCode & "")
+        If WithEntry Then
+            mycmd.Parameters.AddWithValue("?", objManualEntry.EntryBy & "")
+            mycmd.Parameters.AddWithValue("?", objManualEntry.EntryStatus & "")
+        End If
+    End Sub
 
     Public Shared Sub RestoreDeviceLogs(ByVal objManualEntry As ManualEntry, ByRef objError As ErrorObj)
         Try
@@ -489,7 +503,8 @@ Public Class ManualEntryManagement
 
             Try
 
-                mycmd = New OleDbCommand("Insert into " + DevLogTb + " (DeviceId,LogDate,UserId,Direction,DownloadDate,WorkCode) values(" + (objManualEntry.DeviceId).ToString() + ",'" + objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") + "','" + objManualEntry.UserId + "','" + objManualEntry.Direction + "','" + Now.ToString("yyyy-MM-dd HH:mm") + "','" + objManualEntry.WorkCode + "')")
+                mycmd = New OleDbCommand("Insert into " + DevLogTb + " (DeviceId,LogDate,UserId,Direction,DownloadDate,WorkCode) values(" + (objManualEntry.DeviceId).ToString() + ",'" + objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") + "',?,?,'" + Now.ToString("yyyy-MM-dd HH:mm") + "',?)")
+                AddPunchParameters(mycmd, objManualEntry.UserId, objManualEntry, False)
 
                 MyExecuteNonQuery(mycmd)
 
@@ -583,7 +598,8 @@ Public Class ManualEntryManagement
                 Catch ex2 As Exception
 
                 Finally
-                    mycmd = New OleDbCommand("Insert into " + DevLogTb + " (DeviceId,LogDate,UserId,Direction,DownloadDate,WorkCode) values(" + (objManualEntry.DeviceId).ToString() + ",'" + objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") + "','" + objManualEntry.UserId + "','" + objManualEntry.Direction + "','" + Now.ToString("yyyy-MM-dd HH:mm") + "','" + objManualEntry.WorkCode + "')")
+                    mycmd = New OleDbCommand("Insert into " + DevLogTb + " (DeviceId,LogDate,UserId,Direction,DownloadDate,WorkCode) values(" + (objManualEntry.DeviceId).ToString() + ",'" + objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") + "',?,?,'" + Now.ToString("yyyy-MM-dd HH:mm") + "',?)")
+                    AddPunchParameters(mycmd, objManualEntry.UserId, objManualEntry, False)
                     MyExecuteNonQuery(mycmd)
                 End Try
             End Try
@@ -673,7 +689,7 @@ Public Class ManualEntryManagement
 
             Dim strSqlLogDetails As String = vw_DeviceLogList.Replace("DeviceLogs", DeviceTable)
 
-            Dim strSQL As String = "select a.*,'DeviceLogs' as TableName from  ( " + vw_DeviceLogList + " )  a  where  CompanyId in (" + CompanyIdList + " ) and " + FilterExperession + " and LogDate >= #" & CDate(dt_FromDate) & " 00:00# and LogDate <= #" & dt_Todate.ToString("yyyy-MM-dd") & " 23:59:59#  order by Logdate desc"
+            Dim strSQL As String = "select a.*,'DeviceLogs' as TableName from  ( " + vw_DeviceLogList + " )  a  where  CompanyId in (" + CompanyIdList + " ) and " + FilterExperession + " and LogDate >= #" & dt_FromDate.ToString("yyyy-MM-dd") & " 00:00# and LogDate <= #" & dt_Todate.ToString("yyyy-MM-dd") & " 23:59:59#  order by Logdate desc"
 
             Dim mycmd As New OleDbCommand
             mycmd.CommandText = strSQL

@@ -212,10 +212,10 @@ Public Class ServiceManagement
             objError.Message = ex.Message
         Finally
             ServiceManagement.objOleDBCommand.Dispose()
-            If objOleDbConnection.State <> ConnectionState.Closed Then
+            If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                 objOleDbConnection.Close()
             End If
-            objOleDbConnection.Dispose()
+            If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
         End Try
     End Sub
 
@@ -245,10 +245,10 @@ Public Class ServiceManagement
         Catch ex As Exception
             objErrorObj.Message = ex.Message
         Finally
-            If objOleDbConnection.State <> ConnectionState.Closed Then
+            If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                 objOleDbConnection.Close()
             End If
-            objOleDbConnection.Dispose()
+            If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
         End Try
     End Sub
 
@@ -276,10 +276,10 @@ Public Class ServiceManagement
         Catch ex As Exception
             objError.Message = ex.Message
         Finally
-            If objOleDbConnection.State <> ConnectionState.Closed Then
+            If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                 objOleDbConnection.Close()
             End If
-            objOleDbConnection.Dispose()
+            If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
         End Try
     End Sub
 
@@ -317,10 +317,10 @@ Public Class ServiceManagement
             objError.Message = ex.Message
         Finally
             ServiceManagement.objOleDBCommand.Dispose()
-            If objOleDbConnection.State <> ConnectionState.Closed Then
+            If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                 objOleDbConnection.Close()
             End If
-            objOleDbConnection.Dispose()
+            If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
         End Try
     End Sub
 
@@ -438,10 +438,10 @@ Public Class ServiceManagement
         Catch ex As Exception
             objErrorObj.Message = ex.Message
         Finally
-            If objOleDbConnection.State <> ConnectionState.Closed Then
+            If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                 objOleDbConnection.Close()
             End If
-            objOleDbConnection.Dispose()
+            If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
         End Try
     End Sub
 
@@ -552,10 +552,10 @@ Public Class ServiceManagement
             objError.Message = ex.Message
         Finally
             ServiceManagement.objOleDBCommand.Dispose()
-            If objOleDbConnection.State <> ConnectionState.Closed Then
+            If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                 objOleDbConnection.Close()
             End If
-            objOleDbConnection.Dispose()
+            If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
         End Try
     End Sub
 
@@ -582,10 +582,10 @@ Public Class ServiceManagement
         Catch ex As Exception
             objError.Message = ex.Message
         Finally
-            If objOleDbConnection.State <> ConnectionState.Closed Then
+            If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                 objOleDbConnection.Close()
             End If
-            objOleDbConnection.Dispose()
+            If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
         End Try
     End Sub
 
@@ -610,10 +610,10 @@ Public Class ServiceManagement
         Catch ex As Exception
             objErrorObj.Message = ex.Message
         Finally
-            If objOleDbConnection.State <> ConnectionState.Closed Then
+            If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                 objOleDbConnection.Close()
             End If
-            objOleDbConnection.Dispose()
+            If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
         End Try
     End Sub
 
@@ -683,10 +683,9 @@ Public Class ServiceManagement
                     ' in the database.
                     objDeviceLogTemp.LogDateInString = CDate(arr(1)).ToString("yyyy-MM-dd HH:mm:ss")
 
-                    ' Field 2 is read without a guard, so a line with only two fields throws
-                    ' here and ends the batch the same way. Any value other than "0" counts as
-                    ' out.
-                    InOut = arr(2)
+                    ' A line with only two fields has no field 2. Any value other than "0"
+                    ' counts as out.
+                    InOut = If(arr.Length > 2, arr(2), "")
                     objDeviceLogTemp.PunchDirectionId = InOut
                     If InOut = "0" Then
                         objDeviceLogTemp.DeviceDirection = "in"
@@ -957,6 +956,8 @@ Public Class ServiceManagement
                         Else
                             objErrorObj = New Common.ErrorObj
                             objErrorObj.Message = "AddDeviceLogsToDB Web: " & ex.Message
+                            objOleDbConnection.Close()
+                            objOleDbConnection.Dispose()
                             Return
                         End If
                     End Try
@@ -970,10 +971,10 @@ Public Class ServiceManagement
         Catch ex As Exception
             ' Failures outside the per-line insert close the connection, report through
             ' objErrorObj and return. Rows inserted before the failure are kept.
-            If objOleDbConnection.State <> ConnectionState.Closed Then
+            If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                 objOleDbConnection.Close()
             End If
-            objOleDbConnection.Dispose()
+            If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
             objErrorObj = New Common.ErrorObj
             objErrorObj.Message = "AddDeviceLogsToDB Web: " & ex.Message
             Return
@@ -1007,10 +1008,10 @@ Public Class ServiceManagement
             objErrorObj.Message = ex.Message
         Finally
             objOleDBCommand.Dispose()
-            If objOleDbConnection.State <> ConnectionState.Closed Then
+            If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                 objOleDbConnection.Close()
             End If
-            objOleDbConnection.Dispose()
+            If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
         End Try
     End Sub
 
@@ -1097,17 +1098,16 @@ Public Class ServiceManagement
                     Return
                 End If
                 Str = "Insert Into " & .TableName & "("
-                Dim SelectQuery As String = "Select 1 from " & .TableName
+                Dim SelectQuery As String = "Select 1 from " & .TableName & " where 1=1"
                 Dim objErrorObject As New Common.ErrorObj
                 If .EmployeeCode <> "" Then
                     Str = Str & .EmployeeCode & ","
-                    SelectQuery = SelectQuery & " where " & .EmployeeCode & "=" & objDeviceLogs.DeviceEmpCode
+                    SelectQuery = SelectQuery & " and " & .EmployeeCode & "=" & objDeviceLogs.DeviceEmpCode
                 End If
                 If .LogDateTime <> "" Then
                     Str = Str & .LogDateTime & ","
-                    ' The date and time conditions are joined with "and". They form a filter
-                    ' only when the employee code column is configured and has already added
-                    ' the "where".
+                    ' The date and time conditions are joined with "and", after the employee
+                    ' code's condition when that column is configured.
                     SelectQuery = SelectQuery & " and " & .LogDateTime & "='" & CDate(objDeviceLogs.LogDateInString).ToString(.LogDateTimeFormat) & "'"
                 End If
                 If .LogDate <> "" Then

@@ -271,6 +271,7 @@ Partial Public Class UserManagement : Inherits DatabaseConnection
                 End If
                 tempcmdtempcate.Dispose()
             End While
+            resultcmdWeek.Close()
             ' Written only after every step above, so a stored 6.1 means the whole upgrade
             ' ran.
             tempcmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 6.1'"

@@ -225,8 +225,8 @@ Public Class WorkCodeManagement
             objDataReader = MyExecuteReader(ObjCommand)
             Dim flgZero As Boolean = True
             While objDataReader.Read()
-                If IsDBNull(objDataReader("WorkCode")) And flgZero = True Then
-                    WorkCodeList.Add(0)
+                If IsDBNull(objDataReader("WorkCode")) Then
+                    If flgZero = True Then WorkCodeList.Add(0)
                     flgZero = False
                 ElseIf CInt(objDataReader("WorkCode")) = 0 Then
                     If flgZero = True Then
@@ -258,14 +258,14 @@ Public Class WorkCodeManagement
                     objDataReader = MyExecuteReader(ObjCommand)
                     flgZero = True
                     While objDataReader.Read()
-                        If IsDBNull(objDataReader("WorkCode")) And flgZero = True Then
-                            If WorkCodeList.Contains(objDataReader("WorkCode")) = False Then
+                        If IsDBNull(objDataReader("WorkCode")) Then
+                            If WorkCodeList.Contains(0) = False Then
                                 WorkCodeList.Add(0)
                             End If
                             flgZero = False
                         ElseIf CInt(objDataReader("WorkCode")) = 0 Then
                             If flgZero = True Then
-                                If WorkCodeList.Contains(objDataReader("WorkCode")) = False Then
+                                If WorkCodeList.Contains(0) = False Then
                                     WorkCodeList.Add(0)
                                 End If
                                 flgZero = False

@@ -43,6 +43,15 @@ Public Class AttendanceCalculationTests
         Next
     End Sub
 
+    ''' <summary>Stores an in and an out punch of an employee through the device-log code.</summary>
+    Private Shared Sub InAndOut(ByVal Code As String, ByVal InAt As String, ByVal OutAt As String)
+        For Each Punch In {InAt & "|in", OutAt & "|out"}
+            Dim objLog As New eTimeTrackLiteLibrary.Data.Master.DeviceLogs With {.DeviceId = 1, .DeviceEmpCode = Code, .WorkCode = "0",
+                .DownloadDate = "2024-03-11 08:00:00", .LogDateInString = Punch.Split("|"c)(0), .DeviceDirection = Punch.Split("|"c)(1)}
+            DeviceManagement.AddDeviceLogs(objLog, New ErrorObj)
+        Next
+    End Sub
+
     ''' <summary>Calculates the week for both employees as a caller does: one GlobalDataSet for the batch.</summary>
     Private Shared Function Calculate(Optional ByVal RandomCheck As Boolean = False, Optional ByVal Old As Boolean = False, Optional ByVal Filter As String = "EmployeeId in (1,2)") As String
         Dim GlobalDataSet As DataSet = Nothing, Message As String = ""
@@ -85,6 +94,9 @@ Public Class AttendanceCalculationTests
         Assert.Equal("", Calculate())
         Assert.Equal(Asha, Days(1, "StatusCode"))
         Assert.Equal(Ben, Days(2, "StatusCode"))
+        Dim GlobalDataSet As DataSet = Nothing
+        CalculateAttendenceManagement.LoadGlobalDataSet(GlobalDataSet, "2024-03-04", "2024-03-10", "EmployeeId in (1,2)", #3/4/2024#, #3/10/2024#)
+        Assert.Equal({"DepartmentId", "ShiftId", "FromDate", "ToDate"}, GlobalDataSet.Tables("Departmentshift").PrimaryKey.Select(Function(c) c.ColumnName))
     End Sub
 
     <Fact>
@@ -107,6 +119,15 @@ Public Class AttendanceCalculationTests
         TestDatabase.Execute("UPDATE Categories SET MarkWOandHAsAbsent=0 WHERE CategoryId=1; DELETE FROM AttendanceLogs")
         Assert.Equal("", CalculateAttendenceManagement.CalculateEmployeeAttendance(3, #3/4/2024#, #3/10/2024#, Nothing, "EmployeeId in (3)"))
         Assert.Equal("A|A|A|A|A|A|WO", Days(3, "StatusCode"))
+        ' A day after the leaving date is not stored and changes no earlier day.
+        TestDatabase.Execute("UPDATE Employees SET DOR='2024-03-10 00:00:00' WHERE EmployeeId=3; DELETE FROM AttendanceLogs")
+        Assert.Equal("", CalculateAttendenceManagement.CalculateEmployeeAttendance(3, #3/4/2024#, #3/11/2024#, Nothing, "EmployeeId in (3)"))
+        Assert.Equal("A|A|A|A|A|A|WO", Days(3, "StatusCode"))
+        ' The holiday after a present day stays a holiday.
+        InAndOut("3", "2024-03-07 09:00:00", "2024-03-07 17:00:00")
+        TestDatabase.Execute("DELETE FROM AttendanceLogs")
+        Assert.Equal("", CalculateAttendenceManagement.CalculateEmployeeAttendance(3, #3/4/2024#, #3/10/2024#, Nothing, "EmployeeId in (3)"))
+        Assert.Equal("A|A|A|P|H|A|WO", Days(3, "StatusCode"))
     End Sub
 
     <Fact>
@@ -135,15 +156,19 @@ Public Class AttendanceCalculationTests
     Public Sub CleanUps_RemoveDuplicatesAndAFiltersDays()
         MakeWeek()
         Calculate()
+        ' A punch four times in DeviceLogs, and one twice in a month table that has no key.
         TestDatabase.Execute("INSERT INTO AttendanceLogs (AttendanceDate,EmployeeId,StatusCode) SELECT AttendanceDate,EmployeeId,StatusCode FROM AttendanceLogs WHERE EmployeeId=1;" &
-            "INSERT INTO DeviceLogs (UserId,LogDate,DeviceId) VALUES ('1','2024-03-04 09:00:00',1),('1','2024-03-04 09:00:00',1),('1','2024-03-04 17:00:00',1);")
+            "INSERT INTO DeviceLogs (UserId,LogDate,DeviceId) VALUES ('1','2024-03-04 09:00:00',1),('1','2024-03-04 09:00:00',1),('1','2024-03-04 09:00:00',1),('1','2024-03-04 09:00:00',1),('1','2024-03-04 17:00:00',1);" &
+            "CREATE TABLE M (DeviceLogId INTEGER PRIMARY KEY AUTOINCREMENT, DownloadDate DATETIME, DeviceId INTEGER, UserId TEXT, LogDate DATETIME, Direction TEXT, AttDirection TEXT, C1 TEXT, C2 TEXT, C3 TEXT, C4 TEXT, C5 TEXT, C6 TEXT, C7 TEXT, WorkCode TEXT);" &
+            "INSERT INTO M SELECT * FROM DeviceLogs_3_2024; DROP TABLE DeviceLogs_3_2024; ALTER TABLE M RENAME TO DeviceLogs_3_2024;" &
+            "INSERT INTO DeviceLogs_3_2024 (UserId,LogDate,DeviceId) VALUES ('2','2024-03-05 11:30:00',1);")
         Dim objError As New ErrorObj
         CalculateAttendenceManagement.DeleteDuplicateAttendanceLogs("AttendanceLogId > 0 " & CalculateAttendenceManagement.DatewiseFilterExpressionwithAttdate("", #3/4/2024#, #3/10/2024#), objError)
         CalculateAttendenceManagement.DeleteDuplicateDeviceLogs("DeviceLogId > 0 " & CalculateAttendenceManagement.DatewiseFilterExpressionwithLogdate("", #3/4/2024#, #3/10/2024#), objError, #3/4/2024#, #3/10/2024#)
         Assert.Equal("", objError.Message)
         Assert.Equal(14L, TestDatabase.Scalar("SELECT count(*) FROM AttendanceLogs"))
         Assert.Equal(2L, TestDatabase.Scalar("SELECT count(*) FROM DeviceLogs"))
-        Assert.Equal(17L, TestDatabase.Scalar("SELECT count(*) FROM DeviceLogs_3_2024"))
+        Assert.Equal("17|17", TestDatabase.Scalar("SELECT count(*)||'|'||count(DISTINCT UserId||LogDate) FROM DeviceLogs_3_2024"))
 
         CalculateAttendenceManagement.DeleteAttendanceLogByFilter("1", "EmployeeId=2", #3/5/2024#, #3/10/2024#, objError)
         Assert.Equal("", objError.Message)
@@ -241,6 +266,9 @@ Public Class AttendanceCalculationTests
         MakeWeek()
         ' Stored first, a code other than 0 must not hide the 0s after it.
         TestDatabase.Execute("UPDATE DeviceLogs_3_2024 SET WorkCode='10' WHERE DeviceLogId=(SELECT min(DeviceLogId) FROM DeviceLogs_3_2024)")
+        ' Punches without a work code, in DeviceLogs and the month table, count as 0 once.
+        TestDatabase.Execute("UPDATE DeviceLogs_3_2024 SET WorkCode=NULL WHERE LogDate='2024-03-04 12:00:00';" &
+            "INSERT INTO DeviceLogs (UserId,LogDate,DeviceId,WorkCode) VALUES ('1','2024-03-04 08:00:00',1,'0')")
         Dim Codes As New ArrayList, ds As New DataSet, objError As New ErrorObj
         WorkCodeManagement.GetDistinctWorkCodeFromDevicelogs(Codes, "EmployeeId in (1,2)", objError, "2024-03-04", "2024-03-10")
         WorkCodeManagement.GetLogsforWorkCodeAttCalculation(ds, "WorkCode='7'", objError, "2024-03-04", "2024-03-10")
@@ -261,6 +289,8 @@ Public Class AttendanceCalculationTests
         AttendenceManagement.UpdateAttRemarks(New ArrayList From {999}, "late bus", objError)
         Assert.Equal("There is no row at position 0.", objError.Message)
         Assert.Equal("There is no row at position 0.", CalculateAttendenceManagement.CalculateEmployeeAttendance(9, #3/4/2024#, #3/4/2024#, Nothing, "EmployeeId in (9)"))
+        TestDatabase.Execute("CREATE TRIGGER Full BEFORE INSERT ON AttendanceLogs BEGIN SELECT RAISE(ABORT, 'disk full'); END")
+        Assert.Contains("disk full", CalculateAttendenceManagement.CalculateEmployeeAttendance(1, #3/4/2024#, #3/4/2024#, Nothing, "EmployeeId in (1)"))
     End Sub
 
     <Fact>
@@ -286,6 +316,14 @@ Public Class AttendanceCalculationTests
         Assert.Equal("Holiday |0|1|0|0", Day(1, 8, Fields))
         Assert.Equal("Holiday Present |0|1|0|240", Day(2, 8, Fields))
         Assert.Equal("Present |0|0|480|90", Day(1, 7, Fields))
+        ' Back after leaving before shift end: the time after shift end is overtime. The holiday
+        ' is only for the groups it lists.
+        InAndOut("1", "2024-03-06 18:00:00", "2024-03-06 19:00:00")
+        TestDatabase.Execute("UPDATE Holidays SET HolidayGroups='10,21'; UPDATE Employees SET HolidayGroup=1 WHERE EmployeeId=1; UPDATE Employees SET HolidayGroup=21 WHERE EmployeeId=2")
+        Calculate()
+        Assert.Equal("60", Day(1, 6, "OverTime"))
+        Assert.Equal("Absent|0|0|0|0", Day(1, 8, Fields))
+        Assert.Equal("Holiday Present |0|1|0|240", Day(2, 8, Fields))
     End Sub
 
     <Fact>

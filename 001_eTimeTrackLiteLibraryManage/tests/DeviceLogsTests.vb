@@ -217,6 +217,11 @@ Public Class DeviceLogsTests
         Assert.Equal("104 104 104 1", S("select EmployeeCode||' '||EmployeeCodeInDevice||' '||EmployeeName||' '||RecordStatus from Employees where EmployeeId=4"))
         Assert.Equal("Fingerprint 10 2 F42", Bios(4))
         Assert.Equal("", objError.Message)
+        ' An employee that cannot be added gets nothing, and no other employee gets its data.
+        TestDatabase.Execute("CREATE UNIQUE INDEX EmployeeCodes ON Employees(EmployeeCode); INSERT INTO Employees(EmployeeName,EmployeeCode,EmployeeCodeInDevice,RecordStatus) VALUES('Gone','105','105',0)")
+        DeviceManagement.AddEmployeeBio(New EmployeeBio With {.EmployeeCodeInDevice = "105", .BioType = "Fingerprint", .BioVersion = "10", .BioId = 3, .Bio = "F53", .Group = 1}, "", "", Name, objError)
+        Assert.NotEqual("", objError.Message)
+        Assert.Equal("Fingerprint 10 2 F42", Bios(4))
     End Sub
 
     <Fact>

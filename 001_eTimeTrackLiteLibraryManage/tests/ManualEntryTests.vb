@@ -42,9 +42,11 @@ Public Class ManualEntryManagementTests
     Public Sub AddManualEntry_WritesOnePunchAnEmployeeIntoANewMonthTable()
         PunchTestData.SeedPunches()
         Dim e As New ErrorObj, m = Entry(#4/2/2024 9:30:00 AM#, "101", "102")
+        m.WorkCode = "O'T"
         ManualEntryManagement.AddManualEntry(m, e)
         Assert.Equal("", e.Message)
         Assert.Equal("101 04-02 09:30 Manual|102 04-02 09:30 Manual", PunchTestData.MonthRows("DeviceLogs_4_2024"))
+        Assert.Equal("O'T,O'T", TestDatabase.Scalar("select group_concat(WorkCode) from DeviceLogs_4_2024"))
         Assert.Equal(2, m.ManualEntryId)
     End Sub
 
@@ -133,13 +135,14 @@ Public Class ManualEntryManagementTests
     Public Sub RestoreDeviceLogs_PutsBackedUpLogsIntoTheMonthTableAndSkipsARepeat()
         PunchTestData.SeedPunches()
         Dim e As New ErrorObj
-        Dim m As New ManualEntry With {.DeviceId = 3, .ManualEntryDate = #4/2/2024 9:00:00 AM#, .UserId = "101", .Direction = "in", .WorkCode = "0", .EntryTableName = ""}
+        Dim m As New ManualEntry With {.DeviceId = 3, .ManualEntryDate = #4/2/2024 9:00:00 AM#, .UserId = "101", .Direction = "in", .WorkCode = "O'T", .EntryTableName = ""}
         ManualEntryManagement.RestoreDeviceLogs(m, e)
         ManualEntryManagement.RestoreDeviceLogs(m, e)
         m.UserId = "102"
         ManualEntryManagement.RestoreDeviceLogs(m, e)
         Assert.Equal("", e.Message)
         Assert.Equal("101 04-02 09:00 |102 04-02 09:00 ", PunchTestData.MonthRows("DeviceLogs_4_2024"))
+        Assert.Equal("O'T,O'T", TestDatabase.Scalar("select group_concat(WorkCode) from DeviceLogs_4_2024"))
         m.ManualEntryDate = #3/5/2024 9:07:00 AM#
         ManualEntryManagement.RestoreDeviceLogs(m, e)
         m.ManualEntryDate = #2/28/2024 9:05:00 AM# : m.UserId = "101"
@@ -178,7 +181,14 @@ Public Class ManualEntryManagementTests
         ManualEntryManagement.GetESSEmployeeLogDetailsWithFilterExperession(dv, "1", "EmployeeId=2", e, "3", "2024")
         Assert.Equal("", e.Message)
         Assert.Equal("Bala 03-05 09:07 DeviceLogs_3_2024", PunchTestData.RowText(dv.ToTable(), "EmployeeName", "LogDate", "TableName"))
-        ManualEntryManagement.GetESSEmployeeLogDetailsWithFilterExperession(dv, "1", "EmployeeId=1", e, "3", "2024")
+        ' Under a day-first date setting too, the month starts on its first day.
+        Dim Culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            ManualEntryManagement.GetESSEmployeeLogDetailsWithFilterExperession(dv, "1", "EmployeeId=1", e, "3", "2024")
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+        End Try
         Assert.Equal("Asha 03-04 18:30 DeviceLogs|Asha 03-04 09:00 DeviceLogs_3_2024", PunchTestData.RowText(dv.ToTable(), "EmployeeName", "LogDate", "TableName"))
     End Sub
 

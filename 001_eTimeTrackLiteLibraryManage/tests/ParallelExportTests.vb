@@ -137,6 +137,7 @@ Public Class ParallelExportTests
         TestDatabase.CreateUpgraded()
         Dim Details As New ParallelDatabaseDetails, Err As New ErrorObj
         DeviceManagement.GetParallelDatabaseDetails(Details, Err)
+        Details.DatabasePassword = "it's"
         For Each Wanted In {True, False}
             Details.IsParallelDatabaseDowload = Wanted
             DeviceManagement.UpdateIsParrelDatabaseDownloadEnabled(Details, Err)
@@ -144,7 +145,7 @@ Public Class ParallelExportTests
             DeviceManagement.GetParallelDatabaseDetails(Got, Err)
             Assert.Equal("", Err.Message)
             Assert.Equal(Wanted, Got.IsParallelDatabaseDowload)
-            Assert.Equal("AttendanceLogs|yyyy-MM-dd HH:mm:ss", Got.TableName & "|" & Got.LogTimeFormat)
+            Assert.Equal("AttendanceLogs|yyyy-MM-dd HH:mm:ss|it's", Got.TableName & "|" & Got.LogTimeFormat & "|" & Got.DatabasePassword)
         Next
     End Sub
 

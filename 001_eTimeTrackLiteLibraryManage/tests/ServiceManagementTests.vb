@@ -34,6 +34,9 @@ Public Class ServiceManagementTests
         Assert.Equal("sa", Details.DatabaseUserName)
         Assert.Equal("out", Details.OutValue)
         Assert.False(Details.IsParallelDatabaseDowload)
+        ' A settings file that cannot be read is reported, not thrown.
+        ServiceManagement.GetParallelDatabaseDetailsForWeb(Details, Err, Settings("MS Access", TestDatabase.CurrentFile(), "maybe"))
+        Assert.Contains("Boolean", Err.Message)
     End Sub
 
     <Fact>

@@ -54,6 +54,7 @@ Public Class UserManagementTests
         Assert.Equal("eTimeTrackLite 6.6", Column("select Version from MasterSettings"))
         ' The 82 tables and 847 columns of the 6.6 schema, and the rows the steps insert.
         Assert.Equal("82,847", Column(TableAndColumnCount))
+        Assert.Equal("0", Column("select count(PayrollFormulaId) from PayrollFormulas"))
         Assert.Equal("33,6,23,1,1,1,1,1,1,1,2", Column("select (select count(*) from DeviceOperationLogTypes)||','||(select count(*) from AttendanceStates)||','||" &
             "(select count(*) from VerificationMode)||','||(select count(*) from TimeZones)||','||(select count(*) from LogRecordFormat)||','||(select count(*) from MailDetails)||','||" &
             "(select count(*) from ParallelAttLogExportDetails)||','||(select count(*) from WorkCodes)||','||(select count(*) from ParallelDatabaseDetails where InValue='in' and LogDateFormat<>'')||','||" &
@@ -170,9 +171,11 @@ Public Class UserManagementTests
         Add(NewUser("clerk", {1}, {3, 85}))
         UserManagement.GetUsersListForWeb(objView, False, objError)
         Assert.Equal("", objError.Message)
-        objView.RowFilter = "LoginName='clerk'"
-        Assert.Equal({"1:3", "1:85"}, objView.Cast(Of DataRowView)().Select(Function(r) r("CompanyId") & ":" & r("PermissionId")).OrderBy(Function(s) s))
+        Assert.Equal({"clerk:1:3", "clerk:1:85"}, objView.Cast(Of DataRowView)().Select(Function(r) r("LoginName") & ":" & r("CompanyId") & ":" & r("PermissionId")).OrderBy(Function(s) s))
+        ' The administrator (AccessI) is listed only when asked for.
         UserManagement.GetUsersListForWeb1(objView, False, objError)
+        Assert.Equal({"clerk:1"}, objView.Cast(Of DataRowView)().Select(Function(r) r("LoginName") & ":" & r("CompanyId")))
+        UserManagement.GetUsersListForWeb1(objView, True, objError)
         Assert.Equal("", objError.Message)
         Assert.Equal({"admin:", "clerk:1"}, objView.Cast(Of DataRowView)().Select(Function(r) r("LoginName") & ":" & r("CompanyId")))
     End Sub

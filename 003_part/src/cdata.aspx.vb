@@ -56,8 +56,10 @@ Public Class cdata
                     Dim b(iLen - 1) As Byte
 
                     iCounter = 0
-                    While iCounter < iLen
-                        iCounter = iCounter + Request.InputStream.Read(b, iCounter, iLen - iCounter)
+                    Dim iRead As Integer = 1
+                    While iCounter < iLen And iRead > 0
+                        iRead = Request.InputStream.Read(b, iCounter, iLen - iCounter)
+                        iCounter = iCounter + iRead
                     End While
 
 
@@ -286,11 +288,11 @@ Public Class cdata
             Dim ExistenceQuery As String
 
             InsertionQuery = "Insert Into " & paralleldatabasedetail.TableName & "("
-            ExistenceQuery = "Select 1 from " & paralleldatabasedetail.TableName
+            ExistenceQuery = "Select 1 from " & paralleldatabasedetail.TableName & " where 1=1"
             Dim objErrorObj As New eTimeTrackLiteLibrary.Data.Common.ErrorObj
             If paralleldatabasedetail.EmployeeCode <> "" Then
                 InsertionQuery &= paralleldatabasedetail.EmployeeCode & ","
-                ExistenceQuery = ExistenceQuery & " where " & paralleldatabasedetail.EmployeeCode & "=" & objDeviceLogs.DeviceEmpCode
+                ExistenceQuery = ExistenceQuery & " and " & paralleldatabasedetail.EmployeeCode & "=" & objDeviceLogs.DeviceEmpCode
             End If
             If paralleldatabasedetail.LogDateTime <> "" Then
                 InsertionQuery &= paralleldatabasedetail.LogDateTime & ","
@@ -544,7 +546,9 @@ Public Class cdata
                     DeviceManagement.getEmployeeIdbyDeviceCodeForWeb(objEmployee.DeviceCode, 1, EmployeeId, objErrorObj, "", 0)
                     objErrorObj = New eTimeTrackLiteLibrary.Data.Common.ErrorObj
                     eTimeTrackLiteLibrary.Manage.DeviceManagement.SaveEmployeeBioForWeb(EmployeeId, objEmployee.EmployeeName, Password, CardNumber, CInt(FingerVerificationNo), ftr, EmpCode, Privilege, objErrorObj, -1)
-                    ErrorOccured(objErrorObj, HidePasswords(DeviceLogs(i) & "/" & strData))
+                    If ErrorOccured(objErrorObj, HidePasswords(DeviceLogs(i) & "/" & strData)) Then
+                        Return False
+                    End If
                 End If
                 i = i + 1
             End While
