@@ -31,6 +31,11 @@ Public Class AttendanceCalculationTests
             "(1,'Asha','1',1,1,2,'2024-01-01 00:00:00','1','',1,1),(2,'Ben','2',1,1,2,'2024-01-01 00:00:00','2','',2,1);" &
             "INSERT INTO EmployeeShift (EmployeeId,ShiftId,FromDate,ToDate) VALUES (1,5,'2024-01-01 00:00:00','2024-12-31 00:00:00'),(2,5,'2024-01-01 00:00:00','2024-12-31 00:00:00');" &
             "INSERT INTO Holidays (HolidayDate,CompanyId) VALUES ('2024-03-08 00:00:00',1);")
+        Store(Punches)
+    End Sub
+
+    ''' <summary>Stores punches, written as in Punches, through the device-log code.</summary>
+    Private Shared Sub Store(ByVal ParamArray Punches As String())
         For Each p In Punches
             Dim objLog As New eTimeTrackLiteLibrary.Data.Master.DeviceLogs
             objLog.DeviceId = 1
@@ -39,15 +44,6 @@ Public Class AttendanceCalculationTests
             objLog.DeviceDirection = p.Substring(19)
             objLog.WorkCode = If(p.Contains("03-08"), "7", "0")
             objLog.DownloadDate = "2024-03-11 08:00:00"
-            DeviceManagement.AddDeviceLogs(objLog, New ErrorObj)
-        Next
-    End Sub
-
-    ''' <summary>Stores an in and an out punch of an employee through the device-log code.</summary>
-    Private Shared Sub InAndOut(ByVal Code As String, ByVal InAt As String, ByVal OutAt As String)
-        For Each Punch In {InAt & "|in", OutAt & "|out"}
-            Dim objLog As New eTimeTrackLiteLibrary.Data.Master.DeviceLogs With {.DeviceId = 1, .DeviceEmpCode = Code, .WorkCode = "0",
-                .DownloadDate = "2024-03-11 08:00:00", .LogDateInString = Punch.Split("|"c)(0), .DeviceDirection = Punch.Split("|"c)(1)}
             DeviceManagement.AddDeviceLogs(objLog, New ErrorObj)
         Next
     End Sub
@@ -124,7 +120,7 @@ Public Class AttendanceCalculationTests
         Assert.Equal("", CalculateAttendenceManagement.CalculateEmployeeAttendance(3, #3/4/2024#, #3/11/2024#, Nothing, "EmployeeId in (3)"))
         Assert.Equal("A|A|A|A|A|A|WO", Days(3, "StatusCode"))
         ' The holiday after a present day stays a holiday.
-        InAndOut("3", "2024-03-07 09:00:00", "2024-03-07 17:00:00")
+        Store("3:2024-03-07 09:00:in", "3:2024-03-07 17:00:out")
         TestDatabase.Execute("DELETE FROM AttendanceLogs")
         Assert.Equal("", CalculateAttendenceManagement.CalculateEmployeeAttendance(3, #3/4/2024#, #3/10/2024#, Nothing, "EmployeeId in (3)"))
         Assert.Equal("A|A|A|P|H|A|WO", Days(3, "StatusCode"))
@@ -318,7 +314,7 @@ Public Class AttendanceCalculationTests
         Assert.Equal("Present |0|0|480|90", Day(1, 7, Fields))
         ' Back after leaving before shift end: the time after shift end is overtime. The holiday
         ' is only for the groups it lists.
-        InAndOut("1", "2024-03-06 18:00:00", "2024-03-06 19:00:00")
+        Store("1:2024-03-06 18:00:in", "1:2024-03-06 19:00:out")
         TestDatabase.Execute("UPDATE Holidays SET HolidayGroups='10,21'; UPDATE Employees SET HolidayGroup=1 WHERE EmployeeId=1; UPDATE Employees SET HolidayGroup=21 WHERE EmployeeId=2")
         Calculate()
         Assert.Equal("60", Day(1, 6, "OverTime"))
