@@ -18,7 +18,7 @@ Public Class PageHost
         Using conn As New SqliteConnection("Data Source=" & DatabaseFile)
             conn.Open()
             Using cmd As New SqliteCommand(File.ReadAllText(Path.Combine(PartDir,
-                "../001_eTimeTrackLiteLibraryManage/src/eTimeTrackLiteLibrary/Database/eTimeTrackLite.sql")), conn)
+                "../eTimeTrackLiteLibraryManage/src/eTimeTrackLiteLibrary/Database/eTimeTrackLite.sql")), conn)
                 cmd.ExecuteNonQuery()
             End Using
         End Using
