@@ -22,18 +22,18 @@ Partial Public Class UserManagement : Inherits DatabaseConnection
     ''' </summary>
     Public Shared Sub UPdateVersion60to61()
         setupDB()
-        Dim resultEmp As OleDbDataReader
+        Dim versionReader As OleDbDataReader
         Dim tempcmd As New OleDbCommand()
         Dim tempVersion As String = ""
         tempcmd.CommandText = "select Version from MasterSettings"
-        resultEmp = MyExecuteReader(tempcmd)
+        versionReader = MyExecuteReader(tempcmd)
 
-        If resultEmp.Read() Then
+        If versionReader.Read() Then
             ' Only the first MasterSettings row is read, but the version update at the end
             ' sets every row.
-            tempVersion = resultEmp("Version")
+            tempVersion = versionReader("Version")
         End If
-        resultEmp.Close()
+        versionReader.Close()
         If tempVersion = "eTimeTrackLite 6.0" Then
 
             ' The DDL is dialect-specific and chosen by DBTypeCode. With a code that matches
@@ -241,35 +241,35 @@ Partial Public Class UserManagement : Inherits DatabaseConnection
             While resultcmdWeek.Read
                 resWhichSaturday = resultcmdWeek("WhichSaturday")
                 resCategoryId = resultcmdWeek("CategoryId")
-                Dim tempcmdtempcate As New OleDbCommand
+                Dim categoryUpdateCmd As New OleDbCommand
                 If resWhichSaturday = "Every" Then
                     ' CategoryId is read into an Integer, so concatenating it puts a plain
                     ' number into the WHERE clause.
-                    tempcmdtempcate.CommandText = "Update Categories  set WhichSaturday='1,2,3,4,5,' where CategoryId=" & resCategoryId
-                    MyExecuteNonQuery(tempcmdtempcate)
+                    categoryUpdateCmd.CommandText = "Update Categories  set WhichSaturday='1,2,3,4,5,' where CategoryId=" & resCategoryId
+                    MyExecuteNonQuery(categoryUpdateCmd)
                 ElseIf resWhichSaturday = "Alt(2,4)" Then
-                    tempcmdtempcate.CommandText = "Update Categories  set WhichSaturday='2,4,' where CategoryId=" & resCategoryId
-                    MyExecuteNonQuery(tempcmdtempcate)
+                    categoryUpdateCmd.CommandText = "Update Categories  set WhichSaturday='2,4,' where CategoryId=" & resCategoryId
+                    MyExecuteNonQuery(categoryUpdateCmd)
                 ElseIf resWhichSaturday = "Alt(1,3,5)" Then
-                    tempcmdtempcate.CommandText = "Update Categories  set WhichSaturday='1,3,5,' where CategoryId=" & resCategoryId
-                    MyExecuteNonQuery(tempcmdtempcate)
+                    categoryUpdateCmd.CommandText = "Update Categories  set WhichSaturday='1,3,5,' where CategoryId=" & resCategoryId
+                    MyExecuteNonQuery(categoryUpdateCmd)
                 ElseIf resWhichSaturday = "1st" Then
-                    tempcmdtempcate.CommandText = "Update Categories  set WhichSaturday='1,' where CategoryId=" & resCategoryId
-                    MyExecuteNonQuery(tempcmdtempcate)
+                    categoryUpdateCmd.CommandText = "Update Categories  set WhichSaturday='1,' where CategoryId=" & resCategoryId
+                    MyExecuteNonQuery(categoryUpdateCmd)
                 ElseIf resWhichSaturday = "2nd" Then
-                    tempcmdtempcate.CommandText = "Update Categories  set WhichSaturday='2,' where CategoryId=" & resCategoryId
-                    MyExecuteNonQuery(tempcmdtempcate)
+                    categoryUpdateCmd.CommandText = "Update Categories  set WhichSaturday='2,' where CategoryId=" & resCategoryId
+                    MyExecuteNonQuery(categoryUpdateCmd)
                 ElseIf resWhichSaturday = "3rd" Then
-                    tempcmdtempcate.CommandText = "Update Categories  set WhichSaturday='3,' where CategoryId=" & resCategoryId
-                    MyExecuteNonQuery(tempcmdtempcate)
+                    categoryUpdateCmd.CommandText = "Update Categories  set WhichSaturday='3,' where CategoryId=" & resCategoryId
+                    MyExecuteNonQuery(categoryUpdateCmd)
                 ElseIf resWhichSaturday = "4th" Then
-                    tempcmdtempcate.CommandText = "Update Categories  set WhichSaturday='4,' where CategoryId=" & resCategoryId
-                    MyExecuteNonQuery(tempcmdtempcate)
+                    categoryUpdateCmd.CommandText = "Update Categories  set WhichSaturday='4,' where CategoryId=" & resCategoryId
+                    MyExecuteNonQuery(categoryUpdateCmd)
                 ElseIf resWhichSaturday = "5th" Then
-                    tempcmdtempcate.CommandText = "Update Categories  set WhichSaturday='5,' where CategoryId=" & resCategoryId
-                    MyExecuteNonQuery(tempcmdtempcate)
+                    categoryUpdateCmd.CommandText = "Update Categories  set WhichSaturday='5,' where CategoryId=" & resCategoryId
+                    MyExecuteNonQuery(categoryUpdateCmd)
                 End If
-                tempcmdtempcate.Dispose()
+                categoryUpdateCmd.Dispose()
             End While
             resultcmdWeek.Close()
             ' Written only after every step above, so a stored 6.1 means the whole upgrade
@@ -284,16 +284,16 @@ Partial Public Class UserManagement : Inherits DatabaseConnection
     ''' </summary>
     Public Shared Sub UPdateVersion61to62()
         setupDB()
-        Dim resultEmp As OleDbDataReader
+        Dim versionReader As OleDbDataReader
         Dim tempcmd As New OleDbCommand()
         Dim tempVersion As String = ""
         tempcmd.CommandText = "select Version from MasterSettings"
-        resultEmp = MyExecuteReader(tempcmd)
+        versionReader = MyExecuteReader(tempcmd)
 
-        If resultEmp.Read() Then
-            tempVersion = resultEmp("Version")
+        If versionReader.Read() Then
+            tempVersion = versionReader("Version")
         End If
-        resultEmp.Close()
+        versionReader.Close()
         If tempVersion = "eTimeTrackLite 6.1" Then
             Select Case DBTypeCode
                 Case "123"
@@ -346,16 +346,16 @@ Partial Public Class UserManagement : Inherits DatabaseConnection
     ''' </summary>
     Public Shared Sub UPdateVersion62to63()
         setupDB()
-        Dim resultEmp As OleDbDataReader
+        Dim versionReader As OleDbDataReader
         Dim tempcmd As New OleDbCommand()
         Dim tempVersion As String = ""
         tempcmd.CommandText = "select Version from MasterSettings"
-        resultEmp = MyExecuteReader(tempcmd)
+        versionReader = MyExecuteReader(tempcmd)
 
-        If resultEmp.Read() Then
-            tempVersion = resultEmp("Version")
+        If versionReader.Read() Then
+            tempVersion = versionReader("Version")
         End If
-        resultEmp.Close()
+        versionReader.Close()
         If tempVersion = "eTimeTrackLite 6.2" Then
             Select Case DBTypeCode
                 Case "123"
@@ -388,16 +388,16 @@ Partial Public Class UserManagement : Inherits DatabaseConnection
     ''' </summary>
     Public Shared Sub UPdateVersion63to64()
         setupDB()
-        Dim resultEmp As OleDbDataReader
+        Dim versionReader As OleDbDataReader
         Dim tempcmd As New OleDbCommand()
         Dim tempVersion As String = ""
         tempcmd.CommandText = "select Version from MasterSettings"
-        resultEmp = MyExecuteReader(tempcmd)
+        versionReader = MyExecuteReader(tempcmd)
 
-        If resultEmp.Read() Then
-            tempVersion = resultEmp("Version")
+        If versionReader.Read() Then
+            tempVersion = versionReader("Version")
         End If
-        resultEmp.Close()
+        versionReader.Close()
         If tempVersion = "eTimeTrackLite 6.3" Then
             Select Case DBTypeCode
                 Case "123"
@@ -442,16 +442,16 @@ Partial Public Class UserManagement : Inherits DatabaseConnection
     ''' </summary>
     Public Shared Sub UPdateVersion64to65()
         setupDB()
-        Dim resultEmp As OleDbDataReader
+        Dim versionReader As OleDbDataReader
         Dim tempcmd As New OleDbCommand()
         Dim tempVersion As String = ""
         tempcmd.CommandText = "select Version from MasterSettings"
-        resultEmp = MyExecuteReader(tempcmd)
+        versionReader = MyExecuteReader(tempcmd)
 
-        If resultEmp.Read() Then
-            tempVersion = resultEmp("Version")
+        If versionReader.Read() Then
+            tempVersion = versionReader("Version")
         End If
-        resultEmp.Close()
+        versionReader.Close()
         If tempVersion = "eTimeTrackLite 6.4" Then
             Select Case DBTypeCode
                 Case "123"
