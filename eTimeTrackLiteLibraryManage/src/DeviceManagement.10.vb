@@ -10,7 +10,6 @@ Partial Public Class DeviceManagement
     Public Shared Sub GetDeviceCommandById(ByRef objDeviceCommand As DeviceCommand, ByRef objError As ErrorObj)
         Try
             setupDB()
-            Dim strQuery As String
             Dim drReader As OleDbDataReader
             Dim cmdReader As New OleDbCommand
             cmdReader.CommandText = "select * from DeviceCommands where DeviceCommandId= " & objDeviceCommand.DeviceCommandId
@@ -40,7 +39,6 @@ Partial Public Class DeviceManagement
 
         Try
             Dim drReader As OleDbDataReader
-            Dim strQuery As String
 
             setupDB()
             Dim Location As String
@@ -149,7 +147,6 @@ Partial Public Class DeviceManagement
         Try
             setupDB()
             Dim cmd As OleDbCommand
-            Dim strQuery As String
             Dim strTableName As String
             Dim sqlDtDeviceLogs As DataSet
             strTableName = "DeviceLogs_" & strMonth & "_" & strYear

@@ -53,7 +53,7 @@ Partial Public Class DeviceManagement
             If Not objError.Message = "" Then Exit Sub
 
             setupDB()
-            Dim objSqlCommand As New OleDbCommand("Insert into Devices(DeviceFName,DeviceSName,SerialNumber,DeviceDirection,ConnectionType,IpAddress,BaudRate,ComPort,CommKey,TransactionStamp,OpStamp,LastPing,DeviceType,DownLoadType,TimeZone,DeviceLocation,TimeOut) values(?,?,?,?,?,?,?,?,?,'0','0','1900-01-01',?," & CInt(objDevice.DownLoadType) & ",?,?,?)")
+            Dim objSqlCommand As New OleDbCommand("Insert into Devices(DeviceFName,DeviceSName,SerialNumber,DeviceDirection,ConnectionType,IpAddress,BaudRate,ComPort,CommKey,TransactionStamp,OpStamp,LastPing,DeviceType,DownLoadType,TimeZone,DeviceLocation,TimeOut) values(?,?,?,?,?,?,?,?,?,'0','0','1900-01-01',?," & objDevice.DownLoadType & ",?,?,?)")
             With objSqlCommand.Parameters
                 .AddWithValue("?", If(objDevice.DeviceFName, ""))
                 .AddWithValue("?", If(objDevice.DeviceSName, ""))
@@ -209,8 +209,8 @@ Partial Public Class DeviceManagement
                 Dim objSqlCommand5 As New OleDbCommand("Update DeviceLogs set Direction = C1 where DeviceId=" & objDevice.DeviceId)
                 MyExecuteNonQuery(objSqlCommand5)
 
-                Dim objTableName() As String = {Nothing, Nothing, Nothing, "TABLE"}
-                Dim objTableSchema As DataTable = objOLEConnection.GetSchema("tables", objTableName)
+                Dim objRestrictions() As String = {Nothing, Nothing, Nothing, "TABLE"}
+                Dim objTableSchema As DataTable = objOLEConnection.GetSchema("tables", objRestrictions)
                 Dim objFilteredTableSchema As New DataView
                 objFilteredTableSchema = New DataView(objTableSchema, "TABLE_NAME like  '%DeviceLogs_%'", "", DataViewRowState.CurrentRows)
 
@@ -223,8 +223,8 @@ Partial Public Class DeviceManagement
                 Dim objSqlCommand5 As New OleDbCommand("Update DeviceLogs set Direction = '" & RdrLable & "' where DeviceId=" & objDevice.DeviceId)
                 MyExecuteNonQuery(objSqlCommand5)
 
-                Dim objTableName() As String = {Nothing, Nothing, Nothing, "TABLE"}
-                Dim objTableSchema As DataTable = objOLEConnection.GetSchema("tables", objTableName)
+                Dim objRestrictions() As String = {Nothing, Nothing, Nothing, "TABLE"}
+                Dim objTableSchema As DataTable = objOLEConnection.GetSchema("tables", objRestrictions)
                 Dim objFilteredTableSchema As New DataView
                 objFilteredTableSchema = New DataView(objTableSchema, "TABLE_NAME like  '%DeviceLogs_%'", "", DataViewRowState.CurrentRows)
 
@@ -285,8 +285,8 @@ Partial Public Class DeviceManagement
                 Exit Sub
             End If
             objSqlDataReader1.Close()
-            Dim objTableName() As String = {Nothing, Nothing, Nothing, "TABLE"}
-            Dim objTableSchema As DataTable = objOLEConnection.GetSchema("tables", objTableName)
+            Dim objRestrictions() As String = {Nothing, Nothing, Nothing, "TABLE"}
+            Dim objTableSchema As DataTable = objOLEConnection.GetSchema("tables", objRestrictions)
             Dim objFilteredTableSchema As New DataView
             objFilteredTableSchema = New DataView(objTableSchema, "TABLE_NAME like  '%DeviceLogs_%'", "", DataViewRowState.CurrentRows)
 

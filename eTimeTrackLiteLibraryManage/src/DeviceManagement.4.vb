@@ -126,9 +126,8 @@ Partial Public Class DeviceManagement
             IIf(objFormatSettings.Field_6_Format = Nothing, "", objFormatSettings.Field_6_Format), IIf(objFormatSettings.Field_7_Format = Nothing, "", objFormatSettings.Field_7_Format), IIf(objFormatSettings.Field_8_Format = Nothing, "", objFormatSettings.Field_8_Format), _
             IIf(objFormatSettings.Field_9_Format = Nothing, "", objFormatSettings.Field_9_Format), IIf(objFormatSettings.Out_Dir_lbl_Name = Nothing, "", objFormatSettings.Out_Dir_lbl_Name), IIf(objFormatSettings.Out_Dir_txtBox_name = Nothing, "", objFormatSettings.Out_Dir_txtBox_name), _
             IIf(objFormatSettings.In_Dir_txtbox_Value = Nothing, "", objFormatSettings.In_Dir_txtbox_Value), IIf(objFormatSettings.Out_Dir_txtbox_Value = Nothing, "", objFormatSettings.Out_Dir_txtbox_Value), _
-            IIf(objFormatSettings.BreakIn_txtbx_value = Nothing, "", objFormatSettings.BreakIn_txtbx_value), IIf(objFormatSettings.BreakOut_txtbx_value = Nothing, "", objFormatSettings.BreakOut_txtbx_value), IIf(objFormatSettings.SqlStatus = False, objFormatSettings.SqlStatus.ToString, objFormatSettings.SqlStatus.ToString), _
-            IIf(objFormatSettings.MSAccessStatus = False, objFormatSettings.MSAccessStatus.ToString, objFormatSettings.MSAccessStatus.ToString), IIf(objFormatSettings.OracleStatus = False, objFormatSettings.OracleStatus.ToString, objFormatSettings.OracleStatus.ToString)}
-            myCmd = New OleDbCommand()
+            IIf(objFormatSettings.BreakIn_txtbx_value = Nothing, "", objFormatSettings.BreakIn_txtbx_value), IIf(objFormatSettings.BreakOut_txtbx_value = Nothing, "", objFormatSettings.BreakOut_txtbx_value), objFormatSettings.SqlStatus.ToString, _
+            objFormatSettings.MSAccessStatus.ToString, objFormatSettings.OracleStatus.ToString}
             Try
                 myCmd = New OleDbCommand(mysql1)
                 ' Parameters are added in array order, which is the only thing tying each value to

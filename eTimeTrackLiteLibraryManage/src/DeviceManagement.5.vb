@@ -97,7 +97,6 @@ Partial Public Class DeviceManagement
     ''' directory.
     ''' </summary>
     Public Shared Sub GetTableName(ByRef TableName As String)
-        Dim sBasePath As String = ""
         Try
             Using objstreamreader As System.IO.StreamReader = File.OpenText(System.AppDomain.CurrentDomain.BaseDirectory + "\TableName.txt")
 
@@ -113,7 +112,6 @@ Partial Public Class DeviceManagement
         If TableName = Nothing Then TableName = "LogRecords"
     End Sub
     Public Shared Sub GetMDBFileLocation(ByRef FileName As String)
-        Dim sBasePath As String = ""
         Try
             Using objstreamreader As System.IO.StreamReader = File.OpenText(System.AppDomain.CurrentDomain.BaseDirectory + "MDBDatabaseSettings.txt")
 

@@ -192,7 +192,7 @@ Partial Public Class DeviceManagement
 
     Public Shared Sub AddDeviceLogsToParallelDatabase(ByVal InsertQuery As String, ByVal DuplicacyCheckQuery As String, ByVal strConnectionString As String, ByRef objError As ErrorObj)
         Dim CommandObj As OleDbCommand
-        Dim DuplicacycommandObj As OleDbCommand
+        Dim InsertCommandObj As OleDbCommand
         Dim ConnectionObj As OleDbConnection
         Dim datareader As OleDbDataReader
 
@@ -207,12 +207,12 @@ Partial Public Class DeviceManagement
             datareader = CommandObj.ExecuteReader()
 
             If Not datareader.Read() Then
-                DuplicacycommandObj = New OleDbCommand
+                InsertCommandObj = New OleDbCommand
 
-                DuplicacycommandObj.Connection = ConnectionObj
-                DuplicacycommandObj.CommandType = CommandType.Text
-                DuplicacycommandObj.CommandText = InsertQuery
-                DuplicacycommandObj.ExecuteNonQuery()
+                InsertCommandObj.Connection = ConnectionObj
+                InsertCommandObj.CommandType = CommandType.Text
+                InsertCommandObj.CommandText = InsertQuery
+                InsertCommandObj.ExecuteNonQuery()
             End If
             datareader.Close()
 
@@ -258,25 +258,25 @@ Partial Public Class DeviceManagement
 
     Public Shared Sub AddAttendanceLogsToParallelDatabase(ByVal InsertQuery As String, ByVal DuplicacyCheckQuery As String, ByVal strConnectionString As String, ByRef objError As ErrorObj)
         Dim CommandObj As OleDbCommand
-        Dim DuplicacycommandObj As OleDbCommand
+        Dim InsertCommandObj As OleDbCommand
         Dim ConnectionObj As OleDbConnection = New OleDbConnection(strConnectionString)
 
         CommandObj = New OleDbCommand(RefineQueryForWeb(DuplicacyCheckQuery, ConnectionObj), ConnectionObj)
-        DuplicacycommandObj = New OleDbCommand(RefineQueryForWeb(InsertQuery, ConnectionObj), ConnectionObj)
+        InsertCommandObj = New OleDbCommand(RefineQueryForWeb(InsertQuery, ConnectionObj), ConnectionObj)
 
         Try
             ConnectionObj.Open()
             Dim datareader As OleDbDataReader = CommandObj.ExecuteReader()
             If Not datareader.Read() Then
                 
-                DuplicacycommandObj.ExecuteNonQuery()
+                InsertCommandObj.ExecuteNonQuery()
             End If
         Catch ex As Exception
             objError.Message = ex.Message
         Finally
             ConnectionObj.Close()
             CommandObj.Dispose()
-            DuplicacycommandObj.Dispose()
+            InsertCommandObj.Dispose()
         End Try
     End Sub
 

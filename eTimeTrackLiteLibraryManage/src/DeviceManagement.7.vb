@@ -341,7 +341,6 @@ Partial Public Class DeviceManagement
 
             setupDB1(objOleDbConnection)
             objOleDbConnection.Open()
-            Dim strQuery As String
 
             '---Get Punch Direction
             Dim objOleDbCommand As OleDbCommand
@@ -455,7 +454,6 @@ Partial Public Class DeviceManagement
                     End Select
 
                 Catch ex As Exception
-                    Dim i As Integer = 0
                 End Try
 
                 ' The month table is checked again because the shared table may not hold this

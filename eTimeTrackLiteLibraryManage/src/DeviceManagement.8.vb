@@ -28,7 +28,7 @@ Partial Public Class DeviceManagement
         Dim strLines As String() = strData.Split(vbCr)
 
         Dim deviceLog As DeviceLogs, Mnth As Integer = 0, Yr As Integer = 0
-        Dim UserId As String = "", Swipe As String = ""
+        Dim VerifyMode As String = "", Swipe As String = ""
         Dim cmd As OleDb.OleDbCommand, rdr As OleDb.OleDbDataReader, PunchDirectionId As String = ""
         Dim line As Integer
         Try
@@ -37,8 +37,6 @@ Partial Public Class DeviceManagement
             ' The piece after the last CR is never read, so each record must end with a line break
             ' or it is dropped.
             For line = 0 To strLines.Length - 2
-                strLines(line) = strLines(line).Replace(vbTab, vbTab)
-
                 Dim strDataOfaColumn As String() = strLines(line).Split(vbTab)
 
                 ' Empty pieces and LF-only pieces have fewer than two fields and are skipped.
@@ -69,7 +67,7 @@ Partial Public Class DeviceManagement
                         deviceLog.DeviceDirection = "out"
                     End If
                     Swipe = ""
-                    UserId = ""
+                    VerifyMode = ""
                     Try
                         Swipe = strDataOfaColumn(2)
                     Catch ex As Exception
@@ -78,9 +76,9 @@ Partial Public Class DeviceManagement
                     ' Fields 3 and 4 are optional. A missing field 3 becomes "", and a missing
                     ' work code becomes "0".
                     Try
-                        UserId = strDataOfaColumn(3)
+                        VerifyMode = strDataOfaColumn(3)
                     Catch ex As Exception
-                        UserId = ""
+                        VerifyMode = ""
                     End Try
                     Try
                         deviceLog.WorkCode = Trim(strDataOfaColumn(4))
@@ -201,8 +199,7 @@ Partial Public Class DeviceManagement
 
                         ' OLE DB binds "?" by position, so the AddWithValue calls below must stay
                         ' in this order: device code for UserId, then WorkCode, then Swipe into
-                        ' C4, then field 3 into C5. The UserId column holds the device code, not
-                        ' field 3.
+                        ' C4, then VerifyMode into C5.
                         Query = "Insert into " & TableName & "(DeviceId,LogDate,UserId,Direction,DownloadDate,WorkCode,C1,C4,C5) " &
                         "values(" & deviceLog.DeviceId & ",'" & deviceLog.LogDateInString & "',?," &
                         "'" & direction & "','" & deviceLog.DownloadDate & "'," &
@@ -218,7 +215,7 @@ Partial Public Class DeviceManagement
                         ' never null.
                         cmdInsertData.Parameters.AddWithValue("?", "" & deviceLog.WorkCode)
                         cmdInsertData.Parameters.AddWithValue("?", "" & Swipe)
-                        cmdInsertData.Parameters.AddWithValue("?", "" & UserId)
+                        cmdInsertData.Parameters.AddWithValue("?", "" & VerifyMode)
                         cmdInsertData.ExecuteNonQuery()
                         cmdInsertData.Dispose()
                         ' This is set on the first stored punch and never cleared, so the caller
@@ -240,9 +237,9 @@ Partial Public Class DeviceManagement
                         If Not drEmployeeDevice.Read() Then
                             Dim EmpDetails As Employee = New Employee()
 
-                            EmpDetails.EmployeeCode = Trim(Trim(deviceLog.DeviceEmpCode))
-                            EmpDetails.EmployeeName = Trim(Trim(deviceLog.DeviceEmpCode))
-                            EmpDetails.DeviceCode = Trim(Trim(deviceLog.DeviceEmpCode))
+                            EmpDetails.EmployeeCode = Trim(deviceLog.DeviceEmpCode)
+                            EmpDetails.EmployeeName = Trim(deviceLog.DeviceEmpCode)
+                            EmpDetails.DeviceCode = Trim(deviceLog.DeviceEmpCode)
                             CommonFunctions.BreakStringIntoStringandNumber(EmpDetails.EmployeeCode, EmpDetails.StringCode, EmpDetails.NumericCode)
                             EmpDetails.CompanySName = "Default"
                             EmpDetails.CompanyId = 1
@@ -323,11 +320,9 @@ Partial Public Class DeviceManagement
                         ' employee lookup above is skipped for such a line.
                         If ex.Message.ToUpper().Contains("PRIMARY KEY") Then
                             objErrorObj = New ErrorObj()
-                            objErrorObj.Message = "PRIMARY KEY"
                             objErrorObj.Message = ""
                         ElseIf ex.Message.ToUpper().Contains("UNIQUE CONSTRAINT") Then
                             objErrorObj = New ErrorObj()
-                            objErrorObj.Message = "PRIMARY KEY"
                             objErrorObj.Message = ""
                         Else
                             objErrorObj = New ErrorObj()
@@ -437,7 +432,6 @@ Partial Public Class DeviceManagement
                 stringValues = stringValues & "'" & CDate(objDeviceLogs.LogDateInString).ToString(param.LogTimeFormat) & "',"
             End If
             If param.Direction <> "" Then
-                Dim strDirection As String = ""
                 ' The device direction is mapped to the target's own codes, and anything but "in"
                 ' gets OutValue.
                 stringValues = stringValues + "'" + IIf(objDeviceLogs.DeviceDirection = "in", param.InValue, param.OutValue) + "',"

@@ -342,16 +342,15 @@ Partial Public Class DeviceManagement
             Dim restictions() As String = {Nothing, Nothing, Nothing, "TABLE"}
             Dim tables As DataTable = objOLEConnection.GetSchema("tables", restictions)
             Dim DtDevice_Logs As DataView
-            DtDevice_Logs = New DataView
             DtDevice_Logs = New DataView(tables, "TABLE_NAME like  '%DeviceLogs_%'", "", System.Data.DataViewRowState.CurrentRows)
 
 
             Dim i As Integer
-            Dim vw_DeviceLogList1 As String
+            Dim MonthDeviceLogList As String
             i = 0
             While i <= DtDevice_Logs.ToTable().Rows.Count() - 1
-                vw_DeviceLogList1 = vw_DeviceLogList.Replace("DeviceLogs", DtDevice_Logs.ToTable().Rows(i).Item("TABLE_NAME"))
-                objOleDbCommand.CommandText = "select distinct EmployeeId,EmployeeName,EmployeeCodeInDevice,EmployeeCode,CompanySName,DepartmentSName,Location,CategorySName,EmployeesStatus,EmployementType from (select * from  ( " & vw_DeviceLogList1 & " )  a  where " & FilterExperession & ") b"
+                MonthDeviceLogList = vw_DeviceLogList.Replace("DeviceLogs", DtDevice_Logs.ToTable().Rows(i).Item("TABLE_NAME"))
+                objOleDbCommand.CommandText = "select distinct EmployeeId,EmployeeName,EmployeeCodeInDevice,EmployeeCode,CompanySName,DepartmentSName,Location,CategorySName,EmployeesStatus,EmployementType from (select * from  ( " & MonthDeviceLogList & " )  a  where " & FilterExperession & ") b"
 
                 If SourceDataSet.Tables(0).Rows.Count <= 0 Then
                     Try

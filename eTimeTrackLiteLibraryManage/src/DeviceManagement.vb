@@ -82,7 +82,6 @@ Partial Public Class DeviceManagement
 
                     End Select
                 Catch ex As Exception
-                    Dim retVal As Integer = 0
                 End Try
 
                 objOleDBCommand = New OleDbCommand("Select count(1) from " & DeviceLogTableName & " where UserId=? and LogDate=#" & objDeviceLogs.LogDateInString & "#")
