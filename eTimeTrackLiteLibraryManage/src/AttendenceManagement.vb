@@ -144,7 +144,7 @@ Public Class AttendenceManagement
     Public Shared Function GetAttLogIdByEmployeeIdAndAttDate(ByVal EmployeeId As Integer, ByVal AttendanceDate As Date, ByRef objErrorObj As ErrorObj) As Integer
         Try
             setupDB()
-            Dim CmdDetails As New OleDbCommand("Select AttendanceLogId from AttendanceLogs Where EmployeeId=" & CInt(EmployeeId) & " and AttendanceDate= #" & AttendanceDate.ToString("yyyy-MM-dd") & "#")
+            Dim CmdDetails As New OleDbCommand("Select AttendanceLogId from AttendanceLogs Where EmployeeId=" & EmployeeId & " and AttendanceDate= #" & AttendanceDate.ToString("yyyy-MM-dd") & "#")
             Dim drDetails As OleDbDataReader = MyExecuteReader(CmdDetails)
             If drDetails.Read() Then
                 Return CInt(drDetails("AttendanceLogId"))

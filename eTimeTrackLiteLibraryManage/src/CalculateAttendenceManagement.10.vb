@@ -97,35 +97,35 @@ Partial Public Class CalculateAttendenceManagement
         Try
             Dim MonthYearstr As String
             setupDB()
-            Dim mean As Boolean = True
+            Dim KeepDeleting As Boolean = True
             Dim objOleDbDataReader As OleDbDataReader
             Dim objOLEDBCommand As OleDbCommand
-            While (mean = True)
+            While (KeepDeleting = True)
                 objOLEDBCommand = New OleDbCommand("delete FROM DeviceLogs WHERE DeviceLogId   in (SELECT     Min(b.DeviceLogId) FROM   (SELECT     UserId, LogDate FROM(SELECT     COUNT(1) AS S, UserId, LogDate FROM          DeviceLogs where " & FilterExpression & "  GROUP BY UserId, LogDate  ) a WHERE      S <> 1) a LEFT OUTER JOIN DeviceLogs b ON a.UserId = b.UserId AND a.LogDate = b.LogDate GROUP BY b.UserId,b.LogDate)")
                 objOleDbDataReader = MyExecuteReader(objOLEDBCommand)
                 Dim Deleted As Integer = objOleDbDataReader.RecordsAffected
-                Dim dtstr As Date
-                dtstr = FromDate
+                Dim MonthDate As Date
+                MonthDate = FromDate
                 'Next the Query for Months Databases
-                While dtstr.Year < ToDate.Year OrElse (dtstr.Year = ToDate.Year AndAlso dtstr.Month <= ToDate.Month)
-                    Dim mnthstr As Integer
-                    Dim yaerstr As Integer
-                    Dim qur As String
-                    mnthstr = Convert.ToDateTime(dtstr).Month
-                    yaerstr = Convert.ToDateTime(dtstr).Year
-                    MonthYearstr = mnthstr & "_" & yaerstr
-                    qur = "DeviceLogs_" + MonthYearstr
+                While MonthDate.Year < ToDate.Year OrElse (MonthDate.Year = ToDate.Year AndAlso MonthDate.Month <= ToDate.Month)
+                    Dim LogMonth As Integer
+                    Dim LogYear As Integer
+                    Dim LogTableName As String
+                    LogMonth = MonthDate.Month
+                    LogYear = MonthDate.Year
+                    MonthYearstr = LogMonth & "_" & LogYear
+                    LogTableName = "DeviceLogs_" + MonthYearstr
                     Try
-                        objOLEDBCommand = New OleDbCommand("delete FROM " + qur + " WHERE DeviceLogId   in (SELECT     Min(b.DeviceLogId) FROM   (SELECT     UserId, LogDate FROM(SELECT     COUNT(1) AS S, UserId, LogDate FROM          " + qur + " where " & FilterExpression & "  GROUP BY UserId, LogDate  ) a WHERE      S <> 1) a LEFT OUTER JOIN " + qur + " b ON a.UserId = b.UserId AND a.LogDate = b.LogDate GROUP BY b.UserId,b.LogDate)")
+                        objOLEDBCommand = New OleDbCommand("delete FROM " + LogTableName + " WHERE DeviceLogId   in (SELECT     Min(b.DeviceLogId) FROM   (SELECT     UserId, LogDate FROM(SELECT     COUNT(1) AS S, UserId, LogDate FROM          " + LogTableName + " where " & FilterExpression & "  GROUP BY UserId, LogDate  ) a WHERE      S <> 1) a LEFT OUTER JOIN " + LogTableName + " b ON a.UserId = b.UserId AND a.LogDate = b.LogDate GROUP BY b.UserId,b.LogDate)")
                         objOleDbDataReader = MyExecuteReader(objOLEDBCommand)
                         Deleted += objOleDbDataReader.RecordsAffected
                     Catch ex As Exception
 
                     End Try
-                    dtstr = dtstr.AddMonths(1)
+                    MonthDate = MonthDate.AddMonths(1)
                 End While
                 If (Deleted = 0) Then
-                    mean = False
+                    KeepDeleting = False
                 End If
             End While
             Exit Sub
@@ -139,14 +139,14 @@ Partial Public Class CalculateAttendenceManagement
     Public Shared Sub DeleteDuplicateAttendanceLogs(ByVal FilterExpression As String, ByVal objError As ErrorObj)
         Try
             setupDB()
-            Dim mean As Boolean = True
+            Dim KeepDeleting As Boolean = True
             Dim objOleDbDataReader As OleDbDataReader
             Dim objOLEDBCommand As OleDbCommand
-            While (mean = True)
+            While (KeepDeleting = True)
                 objOLEDBCommand = New OleDbCommand("delete  FROM AttendanceLogs WHERE AttendanceLogId   in (SELECT     Min(b.AttendanceLogId) FROM   (SELECT     EmployeeId, AttendanceDate FROM(SELECT     COUNT(1) AS S, EmployeeId, AttendanceDate FROM          AttendanceLogs  where " & FilterExpression & " GROUP BY EmployeeId, AttendanceDate  ) a WHERE      S <> 1) a LEFT OUTER JOIN AttendanceLogs b ON a.EmployeeId = b.EmployeeId AND a.AttendanceDate = b.AttendanceDate GROUP BY b.EmployeeId,b.AttendanceDate)")
                 objOleDbDataReader = MyExecuteReader(objOLEDBCommand)
                 If (objOleDbDataReader.RecordsAffected = 0) Then
-                    mean = False
+                    KeepDeleting = False
                 End If
             End While
             Exit Sub

@@ -61,15 +61,15 @@ Partial Public Class CalculateAttendenceManagement
             'Assigning primary keys to Logs datatable taking from datbase
             GlobalDataSet.Tables("LogRecords").PrimaryKey = New DataColumn() {GlobalDataSet.Tables("LogRecords").Columns("UserId"), GlobalDataSet.Tables("LogRecords").Columns("LogDate")}
 
-            Dim FromDate2 As DateTime = FromDate1
+            Dim MonthDate As DateTime = FromDate1
             ToDate1 = DateAdd(DateInterval.Day, 1, ToDate1)
-            While FromDate2.Year * 12 + FromDate2.Month <= ToDate1.Year * 12 + ToDate1.Month
+            While MonthDate.Year * 12 + MonthDate.Month <= ToDate1.Year * 12 + ToDate1.Month
                 'assigning log records from other tables
                 Log_Table1_Get_Command = vw_LogRecords
                 dt = New DataTable
 
-                Dim logMonth As Integer = Convert.ToDateTime(FromDate2).Month
-                Dim logYear As Integer = Convert.ToDateTime(FromDate2).Year
+                Dim logMonth As Integer = MonthDate.Month
+                Dim logYear As Integer = MonthDate.Year
                 Dim monthandyear As String = logMonth & "_" & logYear
 
                 monthandyear = "DeviceLogs_" & monthandyear
@@ -98,7 +98,7 @@ Partial Public Class CalculateAttendenceManagement
                     End Try
                 End If
 
-                FromDate2 = FromDate2.AddMonths(1)
+                MonthDate = MonthDate.AddMonths(1)
             End While
 
             sqlComm1.CommandText = "select * from Holidays where HolidayDate  >= #" & FromDate & " # and HolidayDate  <= #" & ToDate & " # "

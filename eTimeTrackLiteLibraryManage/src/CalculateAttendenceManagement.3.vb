@@ -27,7 +27,7 @@ Partial Public Class CalculateAttendenceManagement
 
         'logs tables from empdataset
         dt = New DataTable
-        dt = DirectCast(EmployeeDataSet.Tables("LogRecords"), DataTable)
+        dt = EmployeeDataSet.Tables("LogRecords")
         ' The window runs from midnight of the attendance day to 23:59:59 of the next day, so
         ' punches after midnight for a shift that crosses midnight are kept. For day D this covers
         ' D 00:00 through D+1 23:59:59.
@@ -38,7 +38,7 @@ Partial Public Class CalculateAttendenceManagement
 
         'leave
         dt = New DataTable
-        dt = DirectCast(EmployeeDataSet.Tables("LeaveEntriesDetails"), DataTable)
+        dt = EmployeeDataSet.Tables("LeaveEntriesDetails")
         ' Leave whose range includes the attendance date, counting both ends.
         dv = New DataView(dt, " FromDate <= #" & AttendanceDate & "# and ToDate >= #" & AttendanceDate & " #", "", DataViewRowState.CurrentRows)
         dt = dv.ToTable()
@@ -47,7 +47,7 @@ Partial Public Class CalculateAttendenceManagement
 
         'special
         dt = New DataTable
-        dt = DirectCast(EmployeeDataSet.Tables("SpecialEntriesDetails"), DataTable)
+        dt = EmployeeDataSet.Tables("SpecialEntriesDetails")
         dv = New DataView(dt, " FromDate <= #" & AttendanceDate & " # and ToDate >= #" & AttendanceDate & "#", "", DataViewRowState.CurrentRows)
         dt = dv.ToTable()
         dt.TableName = "SpecialEntriesDetails"
@@ -158,7 +158,7 @@ Partial Public Class CalculateAttendenceManagement
 
         'attendance log by previous day
         dt = New DataTable
-        dt = DirectCast(EmployeeDataSet.Tables("AttendanceLogs"), DataTable)
+        dt = EmployeeDataSet.Tables("AttendanceLogs")
         ' This takes the previous day and the attendance day, in ascending date order, so a record
         ' for the attendance date comes last.
         dv = New DataView(dt, " AttendanceDate >= #" & DateAdd(DateInterval.Day, -1, CDate(AttendanceDate)).ToString("yyyy-MM-dd") & "# and AttendanceDate <= #" & AttendanceDate & "#", " AttendanceDate asc ", DataViewRowState.CurrentRows)
@@ -171,7 +171,7 @@ Partial Public Class CalculateAttendenceManagement
         If Not CBool(GlobalDataset.Tables("MasterSettings").Rows(0)("IsFixedShift")) Then
             'shiftrosters
             dt = New DataTable
-            dt = DirectCast(EmployeeDataSet.Tables("EmpShiftFromRosters"), DataTable)
+            dt = EmployeeDataSet.Tables("EmpShiftFromRosters")
             ' The two bounds together match only a ShiftDate equal to the attendance date.
             dv = New DataView(dt, " ShiftDate <= #" & AttendanceDate & "# and ShiftDate >= #" & AttendanceDate & "#", "", DataViewRowState.CurrentRows)
             dt = dv.ToTable()
@@ -180,7 +180,7 @@ Partial Public Class CalculateAttendenceManagement
 
             'employeeshift
             dt = New DataTable
-            dt = DirectCast(EmployeeDataSet.Tables("EmployeeShift"), DataTable)
+            dt = EmployeeDataSet.Tables("EmployeeShift")
             ' Both ends of the range are inclusive.
             dv = New DataView(dt, " FromDate <= #" & AttendanceDate & "# and ToDate >= #" & AttendanceDate & "#", "", DataViewRowState.CurrentRows)
             dt = dv.ToTable()
@@ -189,7 +189,7 @@ Partial Public Class CalculateAttendenceManagement
 
             'departmentshifts
             dt = New DataTable
-            dt = DirectCast(EmployeeDataSet.Tables("Departmentshift"), DataTable)
+            dt = EmployeeDataSet.Tables("Departmentshift")
             dv = New DataView(dt, " FromDate <= #" & AttendanceDate & "# and ToDate >= #" & AttendanceDate & "#", "", DataViewRowState.CurrentRows)
             dt = dv.ToTable()
             dt.TableName = "Departmentshift"

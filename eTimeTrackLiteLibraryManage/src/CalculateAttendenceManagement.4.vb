@@ -120,12 +120,12 @@ Partial Public Class CalculateAttendenceManagement
             End If
         ElseIf ObjAttendanceLog.AttendanceDate.DayOfWeek = LocalDataset.Tables("Employee&CategoryDetails").Rows(0)("WeeklyOff2") Then
 
-            Dim atofnflag As Boolean
+            Dim IsSaturdayWeeklyOff As Boolean
             Dim WeekNumber As String
             Dim SaturdayRecords As String
 
-            atofnflag = LocalDataset.Tables("Employee&CategoryDetails").Rows(0)("SaturdayWeeklyOff")
-            If atofnflag = True Then
+            IsSaturdayWeeklyOff = LocalDataset.Tables("Employee&CategoryDetails").Rows(0)("SaturdayWeeklyOff")
+            If IsSaturdayWeeklyOff = True Then
 
                 SaturdayRecords = LocalDataset.Tables("Employee&CategoryDetails").Rows(0)("whichSaturday")
 
@@ -211,14 +211,10 @@ Partial Public Class CalculateAttendenceManagement
 
 
                     If ShiftDetails.Count = 1 Then
-                        Dim ShiftDuration As Integer
-                        ShiftDuration = 8
-
                         Dim mindif As Integer
-                        ' 8 is passed as the DateInterval, which is Minute, so mindif is in
-                        ' minutes. Group shifts match on either side of the begin time and add
-                        ' no punch-begin tolerance.
-                        mindif = Math.Abs(DateDiff(CType(ShiftDuration, DateInterval), ObjAttendanceLog.FirstPunch, ObjAttendanceLog.AttendanceDate.ToString("yyyy-MM-dd") + " " + ShiftDetails.Item(0).Item("BeginTime")))
+                        ' mindif is in minutes. Group shifts match on either side of the begin
+                        ' time and add no punch-begin tolerance.
+                        mindif = Math.Abs(DateDiff(DateInterval.Minute, ObjAttendanceLog.FirstPunch, ObjAttendanceLog.AttendanceDate.ToString("yyyy-MM-dd") + " " + ShiftDetails.Item(0).Item("BeginTime")))
                         If mindif < MinDiff Then
                             ObjAttendanceLog.ShiftId = ShiftDetails.Item(0).Item("ShiftId")
                             MinDiff = mindif
@@ -394,7 +390,7 @@ Partial Public Class CalculateAttendenceManagement
 
             ' This overrides the day end computed just above. For example, a shift ending
             ' 18:00 with 120 minutes accepts punches until 20:00.
-            If Not (ObjShift.punchEndDuration = 0) Then DayEndTime = DateAdd(DateInterval.Minute, CInt(ObjShift.punchEndDuration), ObjShift.ShiftEndDateTime)
+            If Not (ObjShift.punchEndDuration = 0) Then DayEndTime = DateAdd(DateInterval.Minute, ObjShift.punchEndDuration, ObjShift.ShiftEndDateTime)
             MinDiffBetweenTwoPunch = GlobalDataSet.Tables("MasterSettings").Rows(0)("MinDiffBetweenTwoPunch")
             GetPunchRecords(LocalDataset, ObjAttendanceLog, DayBeginTime, DayEndTime, MinDiffBetweenTwoPunch, ObjCategory, ObjShift)
             CalcultatePeriodStatus(ObjAttendanceLog, ObjShift, ObjCategory)
@@ -444,11 +440,7 @@ Partial Public Class CalculateAttendenceManagement
 
         If ObjAttendanceLog.Holiday = 1 Or ObjAttendanceLog.WeeklyOff = 1 Then
 
-            Dim Formula As String
-
-            Formula = ObjCategory.OvertimeFormula
-
-            If Formula = "OT Not Applicable" Then
+            If ObjCategory.OvertimeFormula = "OT Not Applicable" Then
                 ObjAttendanceLog.OverTime = 0
             Else
                 ' On an off day all worked time becomes overtime and Duration is zeroed,

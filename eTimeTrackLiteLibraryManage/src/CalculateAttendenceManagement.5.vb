@@ -51,11 +51,11 @@ Partial Public Class CalculateAttendenceManagement
                     LogYear = Convert.ToDateTime(objAttendenceLogs.LogRecords(i).LogDate).Year
                     ' The monthly table name has no zero padding. Month 3 gives DeviceLogs_3_
                     ' followed by the year.
-                    Dim DbName As String = LogMonth & "_" & LogYear
-                    DbName = "DeviceLogs_" & DbName
+                    Dim LogTableName As String = LogMonth & "_" & LogYear
+                    LogTableName = "DeviceLogs_" & LogTableName
                     cmd.Parameters.Clear()
                     cmd.Parameters.AddWithValue("?", AttDirection)
-                    cmd.CommandText = "update " & DbName & " set AttDirection = ? where UserId= '" & Replace(EmpCode, "'", "''") & "' and LogDate= #" & CDate(objAttendenceLogs.LogRecords(i).LogDate).ToString("yyyy-MM-dd HH:mm:ss") & "#"
+                    cmd.CommandText = "update " & LogTableName & " set AttDirection = ? where UserId= '" & Replace(EmpCode, "'", "''") & "' and LogDate= #" & CDate(objAttendenceLogs.LogRecords(i).LogDate).ToString("yyyy-MM-dd HH:mm:ss") & "#"
                     MyExecuteNonQuery(cmd)
                     i = i + 1
                 Loop
@@ -67,7 +67,7 @@ Partial Public Class CalculateAttendenceManagement
                 ' A holiday or weekly off that follows an absent day, with no presence and no
                 ' leave, becomes an absence. Clearing Holiday and WeeklyOff lets the pre-day
                 ' pass below treat it as a working-day absence.
-                If objAttendenceLogs.PrevdayIsAbsent And (objAttendenceLogs.Holiday Or objAttendenceLogs.WeeklyOff) And objAttendenceLogs.Present = 0 And Not CBool(objAttendenceLogs.IsOnLeave) Then
+                If objAttendenceLogs.PrevdayIsAbsent And (objAttendenceLogs.Holiday Or objAttendenceLogs.WeeklyOff) And objAttendenceLogs.Present = 0 And Not objAttendenceLogs.IsOnLeave Then
                     objAttendenceLogs.Absent = 1
                     objAttendenceLogs.Status = "Absent"
                     objAttendenceLogs.StatusCode = "A"
@@ -78,7 +78,7 @@ Partial Public Class CalculateAttendenceManagement
 
             ' The repeated-late penalty only hits a fully present working day that is not on
             ' leave.
-            If objAttendenceLogs.MarkAsAbsentForContiousdays And objAttendenceLogs.Holiday = 0 And objAttendenceLogs.WeeklyOff = 0 And Not CBool(objAttendenceLogs.IsOnLeave) And ContinousLateCount >= objAttendenceLogs.ContiousLateDays And objAttendenceLogs.Present = 1 Then
+            If objAttendenceLogs.MarkAsAbsentForContiousdays And objAttendenceLogs.Holiday = 0 And objAttendenceLogs.WeeklyOff = 0 And Not objAttendenceLogs.IsOnLeave And ContinousLateCount >= objAttendenceLogs.ContiousLateDays And objAttendenceLogs.Present = 1 Then
                 ' A half day moves 0.5 from Present to Absent, so 1 and 0 become 0.5 and 0.5.
                 ' Any other AbsentDayType keeps the counts, but the suffix and the count
                 ' deduction still apply.
@@ -148,12 +148,12 @@ Partial Public Class CalculateAttendenceManagement
         End If
 
         'Updating Absent for PreDay 
-        If objAttendenceLogs.IsPreDayMarkAsAbsent And objAttendenceLogs.Absent > 0 And Not CBool(objAttendenceLogs.IsOnLeave) And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 And objAttendenceLogs.AttendanceDate >= objAttendenceLogs.DOJ And objAttendenceLogs.AttendanceDate <= objAttendenceLogs.DOR Then
+        If objAttendenceLogs.IsPreDayMarkAsAbsent And objAttendenceLogs.Absent > 0 And Not objAttendenceLogs.IsOnLeave And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 And objAttendenceLogs.AttendanceDate >= objAttendenceLogs.DOJ And objAttendenceLogs.AttendanceDate <= objAttendenceLogs.DOR Then
             ' Walks back one day at a time. Each unworked weekly off or holiday becomes
             ' Absent. The walk stops at a missing row, a worked day or a regular day.
-            Dim bool As Boolean = True
+            Dim FindPrevday As Boolean = True
             Dim preDate As Date = DateAdd(DateInterval.Day, -1, objAttendenceLogs.AttendanceDate)
-            Do While bool
+            Do While FindPrevday
                 cmd.CommandText = "select AttendanceLogId,Weeklyoff,Present,Holiday From AttendanceLogs where AttendanceDate=#" & preDate.ToString("yyyy-MM-dd") & "# and EmployeeId=" & objAttendenceLogs.EmployeeId
                 Dim dr = MyExecuteReader(cmd)
                 If dr.Read Then
@@ -166,10 +166,10 @@ Partial Public Class CalculateAttendenceManagement
                         preDate = DateAdd(DateInterval.Day, -1, preDate)
                         'Update Status of weeklyOff to absent
                     Else
-                        bool = False
+                        FindPrevday = False
                     End If
                 Else
-                    bool = False
+                    FindPrevday = False
                 End If
                 dr.Close()
             Loop
@@ -177,30 +177,30 @@ Partial Public Class CalculateAttendenceManagement
         ' Only applies when the other two off-day rules are off. It needs a full absence
         ' (Absent = 1), while the pass above accepts any Absent above 0.
         If objAttendenceLogs.IsMarkAsAbsentIfBothPreAndSuffixDayAbsent And Not objAttendenceLogs.IsPreDayMarkAsAbsent And Not objAttendenceLogs.MarkWOandHAsAbsent And objAttendenceLogs.AttendanceDate >= objAttendenceLogs.DOJ And objAttendenceLogs.AttendanceDate <= objAttendenceLogs.DOR Then
-            If objAttendenceLogs.Absent = 1 And Not CBool(objAttendenceLogs.IsOnLeave) And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 Then
+            If objAttendenceLogs.Absent = 1 And Not objAttendenceLogs.IsOnLeave And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 Then
                 ' Collects the ids of consecutive unworked off days going back. They are
                 ' marked Absent only if the regular day before the run was absent and not on
                 ' leave. For example, today absent, Sun and Sat off with no presence, and Fri
                 ' absent turns Sat and Sun into absences.
-                Dim bool As Boolean = True
+                Dim FindPrevday As Boolean = True
                 Dim preDate As Date = DateAdd(DateInterval.Day, -1, objAttendenceLogs.AttendanceDate)
                 Dim SuffixMarktoAbsent As Boolean = False
-                Dim AttendanceLogId As String = ""
-                Do While bool
+                Dim OffDayLogIds As String = ""
+                Do While FindPrevday
                     cmd.CommandText = "select AttendanceLogId,Weeklyoff,Present,Holiday,IsOnLeave From AttendanceLogs where AttendanceDate=#" & preDate.ToString("yyyy-MM-dd") & "# and EmployeeId=" & objAttendenceLogs.EmployeeId
                     Dim dr = MyExecuteReader(cmd)
                     If dr.Read Then
                         If CInt(dr("Weeklyoff")) = 1 Or CInt(dr("Holiday")) = 1 Then
                             If CDbl(dr("Present")) = 0 Then
-                                AttendanceLogId &= CInt(dr("AttendanceLogId")) & ","
+                                OffDayLogIds &= CInt(dr("AttendanceLogId")) & ","
                                 preDate = DateAdd(DateInterval.Day, -1, preDate)
 
                             Else
-                                bool = False
+                                FindPrevday = False
                             End If
 
                         Else
-                            bool = False
+                            FindPrevday = False
 
                             If CDbl(dr("Present")) = 0 And Not CBool(dr("IsOnLeave")) Then
                                 SuffixMarktoAbsent = True
@@ -208,16 +208,16 @@ Partial Public Class CalculateAttendenceManagement
                         End If
 
                     Else
-                        bool = False
+                        FindPrevday = False
                     End If
                     dr.Close()
                 Loop
                 ' An empty run means the previous day was a regular day, so nothing is
                 ' updated.
-                If AttendanceLogId <> "" And SuffixMarktoAbsent Then
+                If OffDayLogIds <> "" And SuffixMarktoAbsent Then
                     ' Drops the trailing comma left by the id list.
-                    AttendanceLogId = AttendanceLogId.Substring(0, AttendanceLogId.Length - 1)
-                    cmd.CommandText = "Update AttendanceLogs set  Status='Absent' , StatusCode='A' , Absent=1 , Weeklyoff=0, Holiday=0 where AttendanceLogId in ( " & AttendanceLogId & " )"
+                    OffDayLogIds = OffDayLogIds.Substring(0, OffDayLogIds.Length - 1)
+                    cmd.CommandText = "Update AttendanceLogs set  Status='Absent' , StatusCode='A' , Absent=1 , Weeklyoff=0, Holiday=0 where AttendanceLogId in ( " & OffDayLogIds & " )"
                     MyExecuteNonQuery(cmd)
                 End If
             End If

@@ -41,10 +41,8 @@ Partial Public Class CalculateAttendenceManagement
                         cmd.Parameters.AddWithValue("@UserId", If(empcode, ""))
                         MyExecuteNonQuery(cmd)
 
-                        Dim dtt As DateTime = Convert.ToDateTime(objAttendenceLogs.LogRecords(i).LogDate)
-                        Dim month As Integer = dtt.Month
-                        Dim dtt1 As DateTime = Convert.ToDateTime(objAttendenceLogs.LogRecords(i).LogDate)
-                        Dim year As Integer = dtt1.Year
+                        Dim month As Integer = Convert.ToDateTime(objAttendenceLogs.LogRecords(i).LogDate).Month
+                        Dim year As Integer = Convert.ToDateTime(objAttendenceLogs.LogRecords(i).LogDate).Year
                         ' Month 3 gives "DeviceLogs_3_" plus the year, with no leading zero on the
                         ' month.
                         Dim tablename As String = month & "_" & year
@@ -66,7 +64,7 @@ Partial Public Class CalculateAttendenceManagement
                     ' A weekly off or holiday after an absent day, with no presence and no leave,
                     ' becomes Absent. Clearing Holiday and WeeklyOff lets the later checks treat
                     ' it as a working day.
-                    If objAttendenceLogs.PrevdayIsAbsent And (objAttendenceLogs.Holiday Or objAttendenceLogs.WeeklyOff) And objAttendenceLogs.Present = 0 And Not CBool(objAttendenceLogs.IsOnLeave) Then
+                    If objAttendenceLogs.PrevdayIsAbsent And (objAttendenceLogs.Holiday Or objAttendenceLogs.WeeklyOff) And objAttendenceLogs.Present = 0 And Not objAttendenceLogs.IsOnLeave Then
                         objAttendenceLogs.Absent = 1
                         objAttendenceLogs.Status = "Absent"
                         objAttendenceLogs.StatusCode = "A"
@@ -76,7 +74,7 @@ Partial Public Class CalculateAttendenceManagement
                 End If
                 ' The penalty needs a fully present working day without leave. For example, with a
                 ' threshold of 3 and a count of 4, the day is penalised and 1 carries on.
-                If objAttendenceLogs.MarkAsAbsentForContiousdays And objAttendenceLogs.Holiday = 0 And objAttendenceLogs.WeeklyOff = 0 And Not CBool(objAttendenceLogs.IsOnLeave) And ContinousLateCount >= objAttendenceLogs.ContiousLateDays And objAttendenceLogs.Present = 1 Then
+                If objAttendenceLogs.MarkAsAbsentForContiousdays And objAttendenceLogs.Holiday = 0 And objAttendenceLogs.WeeklyOff = 0 And Not objAttendenceLogs.IsOnLeave And ContinousLateCount >= objAttendenceLogs.ContiousLateDays And objAttendenceLogs.Present = 1 Then
 
                     ' For "Half Day", Present goes from 1 to 0.5 and Absent gains 0.5. Any other
                     ' type changes neither value, but the suffix is still added and the count is
@@ -95,7 +93,7 @@ Partial Public Class CalculateAttendenceManagement
                     End If
                     ' The OD tag goes in before the lateness suffix, so Status reads, for example,
                     ' "Absent(On OD)(Due to Continous Late)".
-                    If CBool(objAttendenceLogs.IsonSpecialOff) Then
+                    If objAttendenceLogs.IsonSpecialOff Then
                         objAttendenceLogs.Status = objAttendenceLogs.Status & "(On OD)"
                         objAttendenceLogs.StatusCode = objAttendenceLogs.StatusCode & "(OD)"
                     End If
@@ -104,7 +102,7 @@ Partial Public Class CalculateAttendenceManagement
                     ContinousLateCount = ContinousLateCount - objAttendenceLogs.ContiousLateDays
                 End If
                 ' A leave day records no late or early minutes.
-                If CBool(objAttendenceLogs.IsOnLeave) Then
+                If objAttendenceLogs.IsOnLeave Then
                     objAttendenceLogs.EarlyBy = 0
                     objAttendenceLogs.LateBy = 0
                 End If
@@ -155,7 +153,7 @@ Partial Public Class CalculateAttendenceManagement
             ' Walks back from an absent working day over consecutive unworked weekly offs and
             ' holidays and turns each into Absent. It stops at the first day that is missing, is
             ' worked, or is a normal day. Absent > 0 also lets half-day absences trigger it.
-            If objAttendenceLogs.IsPreDayMarkAsAbsent And objAttendenceLogs.Absent > 0 And Not CBool(objAttendenceLogs.IsOnLeave) And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 And objAttendenceLogs.AttendanceDate >= objAttendenceLogs.DOJ And objAttendenceLogs.AttendanceDate <= objAttendenceLogs.DOR Then
+            If objAttendenceLogs.IsPreDayMarkAsAbsent And objAttendenceLogs.Absent > 0 And Not objAttendenceLogs.IsOnLeave And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 And objAttendenceLogs.AttendanceDate >= objAttendenceLogs.DOJ And objAttendenceLogs.AttendanceDate <= objAttendenceLogs.DOR Then
                 Dim FindPrevday As Boolean = True
                 Dim PreDaydate As Date = DateAdd(DateInterval.Day, -1, objAttendenceLogs.AttendanceDate)
                 Dim prvDayAtt As DataRow = Nothing
@@ -196,11 +194,11 @@ Partial Public Class CalculateAttendenceManagement
             ' Applies only when neither the weekly-off rule nor the previous-day rule is on, and
             ' only for a full absence (Absent exactly 1).
             If objAttendenceLogs.IsMarkAsAbsentIfBothPreAndSuffixDayAbsent And Not objAttendenceLogs.IsPreDayMarkAsAbsent And Not objAttendenceLogs.MarkWOandHAsAbsent And objAttendenceLogs.AttendanceDate >= objAttendenceLogs.DOJ And objAttendenceLogs.AttendanceDate <= objAttendenceLogs.DOR Then
-                If objAttendenceLogs.Absent = 1 And Not CBool(objAttendenceLogs.IsOnLeave) And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 Then
+                If objAttendenceLogs.Absent = 1 And Not objAttendenceLogs.IsOnLeave And objAttendenceLogs.WeeklyOff = 0 And objAttendenceLogs.Holiday = 0 Then
                     Dim FindPrevday As Boolean = True
                     Dim PreDaydate As Date = DateAdd(DateInterval.Day, -1, objAttendenceLogs.AttendanceDate)
                     Dim PrevdayIsAbsent As String = ""
-                    Dim PrevdayIsAbsentOnLeave As Boolean = False
+                    Dim PrevdayIsAbsentWithoutLeave As Boolean = False
                     Dim PrvDayAtt As DataRow = Nothing
                     Dim OffDays As New List(Of Date)
                     Do While (1)
@@ -221,7 +219,7 @@ Partial Public Class CalculateAttendenceManagement
                         Else
                             FindPrevday = False
                             If CDbl(PrvDayAtt("Present")) = 0 And Not CBool(PrvDayAtt("IsOnLeave")) Then
-                                PrevdayIsAbsentOnLeave = True
+                                PrevdayIsAbsentWithoutLeave = True
                             End If
 
                             Exit Do
@@ -229,7 +227,7 @@ Partial Public Class CalculateAttendenceManagement
                     Loop
                     ' The off days are marked only when the regular day before them was absent
                     ' and not on leave.
-                    If PrevdayIsAbsentOnLeave Then
+                    If PrevdayIsAbsentWithoutLeave Then
                         For Each PreDaydate In OffDays
                             PrvDayAtt = GetAttendanceDetail(PreDaydate.ToString("yyyy-MM-dd"), GlobalAttendanceLogsDataset.Tables(0), objAttendenceLogs.EmployeeId.ToString, EmployeeDataSet.Tables("AttendanceLogs"))
                             Dim TempPrvDayAtt As DataRow = Nothing

@@ -57,7 +57,7 @@ Partial Public Class CalculateAttendenceManagement
         objCategory.MarkAsAbsentForLate = CBool(LocalDataset.Tables("Employee&CategoryDetails").Rows(0).Item("MarkAsAbsentForLate"))
         ' ContiousLateDay and AbsentDayType are read only when MarkAsAbsentForLate is set.
         ' Otherwise objCategory keeps whatever values it already held.
-        If CBool(objCategory.MarkAsAbsentForLate) Then
+        If objCategory.MarkAsAbsentForLate Then
             objCategory.ContiousLateDay = CInt(LocalDataset.Tables("Employee&CategoryDetails").Rows(0).Item("ContiousLateDay"))
             objCategory.AbsentDayType = LocalDataset.Tables("Employee&CategoryDetails").Rows(0).Item("AbsentDayType")
         End If
@@ -124,7 +124,7 @@ Partial Public Class CalculateAttendenceManagement
         ' 22:00 to 06:00 ends at 06:00 on the day after AttendanceDate. Equal begin and end
         ' times stay on the same day.
         If (objShift.ShiftBeginTime > objShift.ShiftEndTime) Then
-            objShift.ShiftEndDateTime = CDate(DateAdd(DateInterval.Day, 1, CDate(objAttendanceLog.AttendanceDate)) & " " & objShift.ShiftEndTime)
+            objShift.ShiftEndDateTime = CDate(DateAdd(DateInterval.Day, 1, objAttendanceLog.AttendanceDate) & " " & objShift.ShiftEndTime)
         Else
             objShift.ShiftEndDateTime = CDate(objAttendanceLog.AttendanceDate & " " & objShift.ShiftEndTime)
         End If
@@ -166,11 +166,11 @@ Partial Public Class CalculateAttendenceManagement
                     objShift.Break1EndDateTime = CDate(objAttendanceLog.AttendanceDate & " " & objShift.Break1EndTime)
                 Else
                     objShift.Break1BeginDateTime = CDate(objAttendanceLog.AttendanceDate & " " & objShift.Break1BeginTime)
-                    objShift.Break1EndDateTime = CDate(DateAdd(DateInterval.Day, 1, CDate(objAttendanceLog.AttendanceDate)) & " " & objShift.Break1EndTime)
+                    objShift.Break1EndDateTime = CDate(DateAdd(DateInterval.Day, 1, objAttendanceLog.AttendanceDate) & " " & objShift.Break1EndTime)
                 End If
             Else
-                objShift.Break1BeginDateTime = CDate(DateAdd(DateInterval.Day, 1, CDate(objAttendanceLog.AttendanceDate)) & " " & objShift.Break1BeginTime)
-                objShift.Break1EndDateTime = CDate(DateAdd(DateInterval.Day, 1, CDate(objAttendanceLog.AttendanceDate)) & " " & objShift.Break1EndTime)
+                objShift.Break1BeginDateTime = CDate(DateAdd(DateInterval.Day, 1, objAttendanceLog.AttendanceDate) & " " & objShift.Break1BeginTime)
+                objShift.Break1EndDateTime = CDate(DateAdd(DateInterval.Day, 1, objAttendanceLog.AttendanceDate) & " " & objShift.Break1EndTime)
             End If
         End If
         ' Break2 follows the same rules as Break1. It is judged against the shift start only,
@@ -192,11 +192,11 @@ Partial Public Class CalculateAttendenceManagement
                     objShift.Break2EndDateTime = CDate(objAttendanceLog.AttendanceDate & " " & objShift.Break2EndTime)
                 Else
                     objShift.Break2BeginDateTime = CDate(objAttendanceLog.AttendanceDate & " " & objShift.Break2BeginTime)
-                    objShift.Break2EndDateTime = CDate(DateAdd(DateInterval.Day, 1, CDate(objAttendanceLog.AttendanceDate)) & " " & objShift.Break2EndTime)
+                    objShift.Break2EndDateTime = CDate(DateAdd(DateInterval.Day, 1, objAttendanceLog.AttendanceDate) & " " & objShift.Break2EndTime)
                 End If
             Else
-                objShift.Break2BeginDateTime = CDate(DateAdd(DateInterval.Day, 1, CDate(objAttendanceLog.AttendanceDate)) & " " & objShift.Break2BeginTime)
-                objShift.Break2EndDateTime = CDate(DateAdd(DateInterval.Day, 1, CDate(objAttendanceLog.AttendanceDate)) & " " & objShift.Break2EndTime)
+                objShift.Break2BeginDateTime = CDate(DateAdd(DateInterval.Day, 1, objAttendanceLog.AttendanceDate) & " " & objShift.Break2BeginTime)
+                objShift.Break2EndDateTime = CDate(DateAdd(DateInterval.Day, 1, objAttendanceLog.AttendanceDate) & " " & objShift.Break2EndTime)
             End If
         End If
     End Sub

@@ -251,7 +251,7 @@ Partial Public Class CalculateAttendenceManagement
         End If
         ' Below MinOT nothing is overtime and Duration keeps those minutes. Otherwise Duration
         ' keeps only non-overtime minutes.
-        If OverTime < CInt(objCategory.MinOT) Then
+        If OverTime < objCategory.MinOT Then
             objAttendanceLog.OverTime = 0
         Else
             objAttendanceLog.OverTime = OverTime

@@ -173,7 +173,7 @@ Partial Public Class CalculateAttendenceManagement
             Dim EmployeeDataSet As New DataSet
             LoadEmployeeDataSet(EmployeeId, GlobalDataSet, EmployeeDataSet, EmployeeCode)
 
-            Dim InsertCount As Integer = 0
+            Dim ExistingAttendanceLogId As Integer = 0
 
 
             Dim objOleExcute As New OleDbCommand
@@ -182,25 +182,25 @@ Partial Public Class CalculateAttendenceManagement
 
             CurrentDate = FromDate
             While CurrentDate <= ToDate
-                Dim istr = CurrentDate.ToString("yyyy-MM-dd")
+                Dim CurrentDateText = CurrentDate.ToString("yyyy-MM-dd")
 
-                If CheckAttendanceLogExistsNew(istr, EmployeeDataSet, InsertCount) = False Or Recalculate Then
+                If CheckAttendanceLogExistsNew(CurrentDateText, EmployeeDataSet, ExistingAttendanceLogId) = False Or Recalculate Then
 
 
                     If Recalculate Then
-                        If InsertCount <> 0 Then
-                            objOleExcute.CommandText += InsertCount & ","
+                        If ExistingAttendanceLogId <> 0 Then
+                            objOleExcute.CommandText += ExistingAttendanceLogId & ","
                         End If
                     End If
 
 
                     Dim oAttendenceLogs As New AttendenceLogs()
                     oAttendenceLogs.EmployeeId = EmployeeId
-                    oAttendenceLogs.AttendanceDate = CDate(istr)
+                    oAttendenceLogs.AttendanceDate = CDate(CurrentDateText)
                     oAttendenceLogs.EmployeeCode = EmployeeCode
 
                     Dim dsLocalDataSet As New DataSet
-                    LoadLocalDataSet(istr, GlobalDataSet, EmployeeDataSet, dsLocalDataSet, EmployeeCode)
+                    LoadLocalDataSet(CurrentDateText, GlobalDataSet, EmployeeDataSet, dsLocalDataSet, EmployeeCode)
                     IntialializeAttendanceLogs(oAttendenceLogs, GlobalDataSet, dsLocalDataSet)
                     ProcessAttendanceLogs(oAttendenceLogs, GlobalDataSet, dsLocalDataSet)
                     SaveAttendanceLogNew(oAttendenceLogs, EmployeeDataSet, RandomCheckPurpose, dsAttendanceLogs)
@@ -257,17 +257,17 @@ Partial Public Class CalculateAttendenceManagement
 
             CurrentDate = FromDate
             While CurrentDate <= ToDate
-                Dim istr = CurrentDate.ToString("yyyy-MM-dd")
+                Dim CurrentDateText = CurrentDate.ToString("yyyy-MM-dd")
 
-                If CheckAttendanceLogExists(istr, EmployeeDataSet) = False Or Recalculate Then
+                If CheckAttendanceLogExists(CurrentDateText, EmployeeDataSet) = False Or Recalculate Then
 
                     Dim oAttendenceLogs As New AttendenceLogs()
                     oAttendenceLogs.EmployeeId = EmployeeId
-                    oAttendenceLogs.AttendanceDate = CDate(istr)
+                    oAttendenceLogs.AttendanceDate = CDate(CurrentDateText)
                     oAttendenceLogs.EmployeeCode = EmployeeCode
 
                     Dim dsLocalDataSet As New DataSet
-                    LoadLocalDataSet(istr, GlobalDataSet, EmployeeDataSet, dsLocalDataSet, EmployeeCode)
+                    LoadLocalDataSet(CurrentDateText, GlobalDataSet, EmployeeDataSet, dsLocalDataSet, EmployeeCode)
                     IntialializeAttendanceLogs(oAttendenceLogs, GlobalDataSet, dsLocalDataSet)
                     ProcessAttendanceLogs(oAttendenceLogs, GlobalDataSet, dsLocalDataSet)
                     SaveAttendanceLog(oAttendenceLogs, EmployeeDataSet, RandomCheckPurpose)
