@@ -180,14 +180,14 @@ Public Class AccessCardManagement
        End Sub
 
        Public Shared Sub AssignAccessCardToDevice(ByVal AccessCardId As Integer, ByVal DeviceId As Integer, ByVal FromDate As String, ByVal Todate As String, ByVal BeginTime As String, ByVal EndTime As String, ByVal TimeZoneIndex As Integer, ByRef objError As ErrorObj)
-           Dim objCommUpdate As OleDbCommand
+           Dim objCommDelete As OleDbCommand
            Dim objCommInsert As OleDbCommand
 
            Try
                setupDB()
-               objCommUpdate = New OleDbCommand("Delete from AccessCardDevices where AccessCardId=" + CStr(AccessCardId) + " and DeviceId=" + CStr(DeviceId))
-               MyExecuteNonQuery(objCommUpdate)
-               objCommUpdate.Dispose()
+               objCommDelete = New OleDbCommand("Delete from AccessCardDevices where AccessCardId=" + CStr(AccessCardId) + " and DeviceId=" + CStr(DeviceId))
+               MyExecuteNonQuery(objCommDelete)
+               objCommDelete.Dispose()
 
                objCommInsert = New OleDbCommand
                objCommInsert.CommandText = "insert into AccessCardDevices(AccessCardId,DeviceId,FromDate,Todate,BeginTime,EndTime,TimeZoneIndex) values(" + CStr(AccessCardId) + "," + CStr(DeviceId) + ",?,?,?,?," + CStr(TimeZoneIndex) + ")"

@@ -249,21 +249,18 @@ Public Class ManualEntryManagement
             Dim ds As New DataSet
             MyFill(mycmd, ds)
             ds.Tables(0).PrimaryKey = New DataColumn() {ds.Tables(0).Columns("UserId"), ds.Tables(0).Columns("LogDate")}
-            Dim vw_Logs As String
             Dim dt_RecLogs As DataTable
             Dim intMonth, intYear As Integer
             Dim strTableName As String
             Dim dt_CurrentDate As DateTime = FromDate
             Dim n As Integer
             While (dt_CurrentDate.Year * 12 + dt_CurrentDate.Month) <= (CDate(ToDate).Year * 12 + CDate(ToDate).Month)
-                vw_Logs = vw_LogRecords
                 dt_RecLogs = New DataTable()
-                intMonth = Convert.ToDateTime(dt_CurrentDate).Month
-                intYear = Convert.ToDateTime(dt_CurrentDate).Year
+                intMonth = dt_CurrentDate.Month
+                intYear = dt_CurrentDate.Year
                 strTableName = intMonth & "_" & intYear
 
                 strTableName = "DeviceLogs_" & strTableName
-                vw_Logs = vw_Logs.Replace("DeviceLogs", strTableName)
                 mycmd.CommandText = "select * from  " & strTableName & " where Logdate>=#" + FromDate + " 00:00# and Logdate<=#" + ToDate + " 23:59:59# order by Logdate"
 
                 If ds.Tables(0).Rows.Count <= 0 Then
@@ -439,13 +436,13 @@ Public Class ManualEntryManagement
 
     Private Shared Function ValidateManualEntry(ByVal objManualEntry As ManualEntry) As Boolean
         Try
-            Dim b As Boolean = True
+            Dim IsValid As Boolean = True
             If Not String.IsNullOrEmpty(objManualEntry.EntryTableName) Then
                 Dim mycmdV As OleDbCommand = New OleDbCommand("Select 1 from " & objManualEntry.EntryTableName & "  where  DeviceLogId <>" & objManualEntry.ManualEntryId & " and UserId='" + objManualEntry.UserId + "' and LogDate=#" + objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") + "#")
                 Dim myDRV As OleDbDataReader = MyExecuteReader(mycmdV)
 
                 If myDRV.HasRows Then
-                    b = False
+                    IsValid = False
                 End If
 
                 myDRV.Close()
@@ -455,14 +452,14 @@ Public Class ManualEntryManagement
                 Dim myDRj As OleDbDataReader = MyExecuteReader(myCmdj)
 
                 If myDRj.HasRows Then
-                    b = False
+                    IsValid = False
                 Else
                     Dim b_Val As Boolean
                     Try
                         Dim mycmd As OleDbCommand = New OleDbCommand("Select count(1) from " & DevLogTb & "  where  DeviceLogId <>" & objManualEntry.ManualEntryId & " and UserId='" + objManualEntry.UserId + "' and LogDate=#" + objManualEntry.ManualEntryDate.ToString("yyyy-MM-dd HH:mm:ss") + "#")
                         MyExecuteScalar(mycmd, b_Val)
                         If b_Val Then
-                            b = False
+                            IsValid = False
                         End If
 
                     Catch ex As Exception
@@ -471,7 +468,7 @@ Public Class ManualEntryManagement
                 End If
             End If
 
-            Return b
+            Return IsValid
         Catch ex As Exception
             Throw
         Finally
@@ -632,8 +629,8 @@ Public Class ManualEntryManagement
             While (dt_CurrentDate.Year * 12 + dt_CurrentDate.Month) <= (CDate(ToDate).Year * 12 + CDate(ToDate).Month)
                 vw_Logs = vw_DeviceLogList
                 dt_RecLogs = New DataTable()
-                intMonth = Convert.ToDateTime(dt_CurrentDate).Month
-                intYear = Convert.ToDateTime(dt_CurrentDate).Year
+                intMonth = dt_CurrentDate.Month
+                intYear = dt_CurrentDate.Year
                 strTableName = intMonth & "_" & intYear
 
                 strTableName = "DeviceLogs_" & strTableName

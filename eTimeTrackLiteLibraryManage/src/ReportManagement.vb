@@ -53,8 +53,8 @@ Public Class ReportManagement
             While (Fromdate.Year * 12 + Fromdate.Month) <= (CDate(strToDate).Year * 12 + CDate(strToDate).Month)
                 str_TableName = vw_DeviceLogList
                 dt_table = New DataTable
-                month = Convert.ToDateTime(Fromdate).Month
-                year = Convert.ToDateTime(Fromdate).Year
+                month = Fromdate.Month
+                year = Fromdate.Year
                 TableSuffix = month & "_" & year
                 TableSuffix = "DeviceLogs_" & TableSuffix
                 str_TableName = vw_DeviceLogList.Replace("DeviceLogs", TableSuffix)
@@ -264,41 +264,41 @@ Public Class ReportManagement
     End Sub
     Public Shared Sub GetEmployeeShiftSchedulerDetails(ByVal FilterExpression As String, ByVal FromDate As String, ByVal ToDate As String, ByRef varErrorObj As Data.Common.ErrorObj, ByRef SourceDataSet As DataSet)
         Try
-            Dim oledbcommand As OleDbCommand
+            Dim m_OleDbCommand As OleDbCommand
             Setupdb()
-            oledbcommand = New OleDbCommand
-             oledbcommand.CommandText = "select * from Shifts where RecordStatus=1  "
+            m_OleDbCommand = New OleDbCommand
+             m_OleDbCommand.CommandText = "select * from Shifts where RecordStatus=1  "
             SourceDataSet.Tables.Add("ShiftDetails")
-            MyTableFill(oledbcommand, SourceDataSet.Tables("ShiftDetails"))
-             oledbcommand.CommandText = "select * from Holidays where HolidayDate  >= #" & FromDate & " # and HolidayDate  <= #" & ToDate & " # "
+            MyTableFill(m_OleDbCommand, SourceDataSet.Tables("ShiftDetails"))
+             m_OleDbCommand.CommandText = "select * from Holidays where HolidayDate  >= #" & FromDate & " # and HolidayDate  <= #" & ToDate & " # "
             SourceDataSet.Tables.Add("HolidayDetails")
-            MyTableFill(oledbcommand, SourceDataSet.Tables("HolidayDetails"))
-            oledbcommand.CommandText = "Select EmployeeId,ShiftId,FromDate,ToDate from " _
+            MyTableFill(m_OleDbCommand, SourceDataSet.Tables("HolidayDetails"))
+            m_OleDbCommand.CommandText = "Select EmployeeId,ShiftId,FromDate,ToDate from " _
                                     & " ( " & vw_EmployeeShiftDetails & " ) " _
                                     & "a where " & DatewiseFilterExpressionwithFromDateAndTodate(FilterExpression, FromDate, ToDate)
             SourceDataSet.Tables.Add("EmployeeShift")
-            MyTableFill(oledbcommand, SourceDataSet.Tables("EmployeeShift"))
+            MyTableFill(m_OleDbCommand, SourceDataSet.Tables("EmployeeShift"))
 
-            oledbcommand.CommandText = "Select DepartmentId,ShiftId,FromDate,ToDate,CompanyId from CompanyDepartmentShifts where " & DatewiseFilterExpressionwithFromDateAndTodate("DepartmentId>0", FromDate, ToDate)
+            m_OleDbCommand.CommandText = "Select DepartmentId,ShiftId,FromDate,ToDate,CompanyId from CompanyDepartmentShifts where " & DatewiseFilterExpressionwithFromDateAndTodate("DepartmentId>0", FromDate, ToDate)
             SourceDataSet.Tables.Add("Departmentshift")
-            MyTableFill(oledbcommand, SourceDataSet.Tables("Departmentshift"))
+            MyTableFill(m_OleDbCommand, SourceDataSet.Tables("Departmentshift"))
 
-             oledbcommand.CommandText = "Select * from  ShiftCalendarShifts " _
+             m_OleDbCommand.CommandText = "Select * from  ShiftCalendarShifts " _
                                        & " where ShiftDate  >= #" & DateAdd(DateInterval.Day, -1, CDate(FromDate)).ToString("yyyy-MM-dd") & " # and ShiftDate <= #" & DateAdd(DateInterval.Day, 1, CDate(ToDate)).ToString("yyyy-MM-dd") & "#"
             SourceDataSet.Tables.Add("ShiftCalendershift")
-            MyTableFill(oledbcommand, SourceDataSet.Tables("ShiftCalendershift"))
+            MyTableFill(m_OleDbCommand, SourceDataSet.Tables("ShiftCalendershift"))
             If FilterExpression <> "" Then
-                oledbcommand.CommandText = "select * from " _
+                m_OleDbCommand.CommandText = "select * from " _
                     & " ( " & vw_EmployeeAndCategoryDetails & " )  " _
                     & "a  where " & FilterExpression & " and RecordStatus=1"
             Else
-                oledbcommand.CommandText = "select * from " _
+                m_OleDbCommand.CommandText = "select * from " _
                  & " ( " & vw_EmployeeAndCategoryDetails & " )  " _
                  & "a  where  RecordStatus=1"
             End If
 
             SourceDataSet.Tables.Add("Employee&CategoryDetails")
-            MyTableFill(oledbcommand, SourceDataSet.Tables("Employee&CategoryDetails"))
+            MyTableFill(m_OleDbCommand, SourceDataSet.Tables("Employee&CategoryDetails"))
         Catch ex As Exception
             varErrorObj.Message = ex.ToString
             Exit Sub
@@ -328,9 +328,9 @@ Public Class ReportManagement
             Dim m_OleDbCommand As New OleDbCommand
             m_OleDbCommand.CommandText = "select * from ( " & vw_AttendanceLogs _
                         & " )  a  where RecordStatus =1 and " & "CompanyId In(" & ObjCompanyIdList & ") And " & FilterExpression & " order By StringCode,NumericCode"
-            Dim DataSet As New System.Data.DataSet
-            MyFill(m_OleDbCommand, DataSet)
-            objdataview = DataSet.Tables(0).DefaultView
+            Dim objDataSet As New System.Data.DataSet
+            MyFill(m_OleDbCommand, objDataSet)
+            objdataview = objDataSet.Tables(0).DefaultView
         Catch ex As Exception
             objError.Message = ex.ToString
             Exit Sub
@@ -442,8 +442,8 @@ Public Class ReportManagement
             Fromdate = CDate(strFromDate)
             While (Fromdate.Year * 12 + Fromdate.Month) <= (CDate(strToDate).Year * 12 + CDate(strToDate).Month)
                 dt_table = New DataTable
-                month = Convert.ToDateTime(Fromdate).Month
-                year = Convert.ToDateTime(Fromdate).Year
+                month = Fromdate.Month
+                year = Fromdate.Year
                 TableSuffix = month & "_" & year
                 TableSuffix = "DeviceLogs_" & TableSuffix
 

@@ -660,7 +660,6 @@ Public Class ServiceManagement
             ' line break. A record therefore has to end with a line feed. "A" LF "B" gives the
             ' pieces "A" and LF+"B", so B is never stored.
             For i = 0 To oDeviceLogs.Length - 2
-                oDeviceLogs(i) = oDeviceLogs(i).Replace(Chr(9), vbTab)
                 Dim arr() As String = oDeviceLogs(i).Split(vbTab)
                 ' Empty pieces, and pieces without a tab, give a single field and are passed
                 ' over without touching the database or the error object.
@@ -692,18 +691,18 @@ Public Class ServiceManagement
                     Else
                         objDeviceLogTemp.DeviceDirection = "out"
                     End If
-                    Dim c1, c2 As String
-                    c1 = ""
-                    c2 = ""
+                    Dim Swipe, VerifyMode As String
+                    Swipe = ""
+                    VerifyMode = ""
                     Try
-                        c1 = arr(2)
+                        Swipe = arr(2)
                     Catch ex As Exception
-                        c1 = ""
+                        Swipe = ""
                     End Try
                     Try
-                        c2 = arr(3)
+                        VerifyMode = arr(3)
                     Catch ex As Exception
-                        c2 = ""
+                        VerifyMode = ""
                     End Try
                     Try
                         objDeviceLogTemp.WorkCode = Trim(arr(4))
@@ -874,8 +873,8 @@ Public Class ServiceManagement
                         objOleDBCommand2 = New OleDbCommand(SQLString)
                         AddTextParameter(objOleDBCommand2, Trim(objDeviceLogTemp.DeviceEmpCode))
                         AddTextParameter(objOleDBCommand2, objDeviceLogTemp.WorkCode)
-                        AddTextParameter(objOleDBCommand2, c1)
-                        AddTextParameter(objOleDBCommand2, c2)
+                        AddTextParameter(objOleDBCommand2, Swipe)
+                        AddTextParameter(objOleDBCommand2, VerifyMode)
 
                         objOleDBCommand2.CommandType = CommandType.Text
                         objOleDBCommand2.Connection = objOleDbConnection
@@ -900,9 +899,9 @@ Public Class ServiceManagement
                         If (objOleDBDataReader1.Read() = False) Then
 
                             objEmployee = New eTimeTrackLiteLibrary.Data.Master.Employee
-                            objEmployee.EmployeeCode = Trim(Trim(objDeviceLogTemp.DeviceEmpCode))
-                            objEmployee.EmployeeName = Trim(Trim(objDeviceLogTemp.DeviceEmpCode))
-                            objEmployee.DeviceCode = Trim(Trim(objDeviceLogTemp.DeviceEmpCode))
+                            objEmployee.EmployeeCode = Trim(objDeviceLogTemp.DeviceEmpCode)
+                            objEmployee.EmployeeName = Trim(objDeviceLogTemp.DeviceEmpCode)
+                            objEmployee.DeviceCode = Trim(objDeviceLogTemp.DeviceEmpCode)
                             CommonFunctions.BreakStringIntoStringandNumber((objEmployee.EmployeeCode), objEmployee.StringCode, objEmployee.NumericCode)
                             objEmployee.CompanySName = "Default"
                             objEmployee.CompanyId = 1
@@ -947,11 +946,9 @@ Public Class ServiceManagement
                         ' the batch at this line.
                         If ex.Message.ToUpper().Contains("PRIMARY KEY") = True Then
                             objErrorObj = New Common.ErrorObj
-                            objErrorObj.Message = "PRIMARY KEY"
                             objErrorObj.Message = ""
                         ElseIf ex.Message.ToUpper().Contains("UNIQUE CONSTRAINT") = True Then
                             objErrorObj = New Common.ErrorObj
-                            objErrorObj.Message = "PRIMARY KEY"
                             objErrorObj.Message = ""
                         Else
                             objErrorObj = New Common.ErrorObj
@@ -1040,20 +1037,20 @@ Public Class ServiceManagement
     ''' d='v'". Text with no "where" is returned as given.
     ''' </summary>
     Public Shared Function ReplaceHashAfterWhereForWeb(ByVal str As String) As String
-        Dim BeforeWhere, str2, str1 As String
-        str1 = ""
+        Dim BeforeWhere, FromWhere, Result As String
+        Result = ""
         Dim index As Integer = 0
         index = str.ToLower.IndexOf("where")
         BeforeWhere = ""
-        str2 = ""
+        FromWhere = ""
         If index > -1 Then
             BeforeWhere = str.Substring(0, index)
-            str2 = str.Substring(index, str.Length - BeforeWhere.Length)
-            str1 = BeforeWhere & str2.Replace("#", "'")
+            FromWhere = str.Substring(index, str.Length - BeforeWhere.Length)
+            Result = BeforeWhere & FromWhere.Replace("#", "'")
         Else
-            str1 = str
+            Result = str
         End If
-        Return str1
+        Return Result
     End Function
 
     ''' <summary>
@@ -1078,7 +1075,7 @@ Public Class ServiceManagement
     ''' and values are appended in the same order.
     ''' </summary>
     Private Shared Sub UploadLogsToParallelDatabase(ByVal objDeviceLogs As Master.DeviceLogs, ByVal oParallelDatabaseDetails As Master.ParallelDatabaseDetails)
-        Dim Str As String = ""
+        Dim InsertQuery As String = ""
         ' A nine-character code loses its first character, so "012345678" is sent as
         ' "12345678". This changes the caller's DeviceLogs object, but the main table was
         ' written before this runs.
@@ -1097,84 +1094,84 @@ Public Class ServiceManagement
                 If .WorkCode <> "" AndAlso Not IsNumberLiteral(objDeviceLogs.WorkCode) Then
                     Return
                 End If
-                Str = "Insert Into " & .TableName & "("
+                InsertQuery = "Insert Into " & .TableName & "("
                 Dim SelectQuery As String = "Select 1 from " & .TableName & " where 1=1"
                 Dim objErrorObject As New Common.ErrorObj
                 If .EmployeeCode <> "" Then
-                    Str = Str & .EmployeeCode & ","
+                    InsertQuery = InsertQuery & .EmployeeCode & ","
                     SelectQuery = SelectQuery & " and " & .EmployeeCode & "=" & objDeviceLogs.DeviceEmpCode
                 End If
                 If .LogDateTime <> "" Then
-                    Str = Str & .LogDateTime & ","
+                    InsertQuery = InsertQuery & .LogDateTime & ","
                     ' The date and time conditions are joined with "and", after the employee
                     ' code's condition when that column is configured.
                     SelectQuery = SelectQuery & " and " & .LogDateTime & "='" & CDate(objDeviceLogs.LogDateInString).ToString(.LogDateTimeFormat) & "'"
                 End If
                 If .LogDate <> "" Then
-                    Str = Str & .LogDate & ","
+                    InsertQuery = InsertQuery & .LogDate & ","
                     SelectQuery = SelectQuery & " and " & .LogDate & "='" & CDate(objDeviceLogs.LogDateInString).ToString(.LogDateFormat) & "'"
                 End If
                 If .LogTime <> "" Then
-                    Str = Str & .LogTime & ","
+                    InsertQuery = InsertQuery & .LogTime & ","
                     ' Each part uses the .NET format string stored in the details. For a punch
                     ' at 08:05:09, "HH:mm" sends "08:05" and "HH:mm:ss" sends "08:05:09".
                     SelectQuery = SelectQuery & " and " & .LogTime & "='" & CDate(objDeviceLogs.LogDateInString).ToString(.LogTimeFormat) & "'"
                 End If
                 If .Direction <> "" Then
-                    Str = Str & .Direction & ","
+                    InsertQuery = InsertQuery & .Direction & ","
                 End If
                 If .WorkCode <> "" Then
-                    Str = Str & .WorkCode & ","
+                    InsertQuery = InsertQuery & .WorkCode & ","
                 End If
                 If .IsReservedField1 <> 0 Then
                     If .ReservedField1 <> "" Then
-                        Str = Str & .ReservedField1 & ","
+                        InsertQuery = InsertQuery & .ReservedField1 & ","
                     End If
                 End If
                 If .IsReservedField2 <> 0 Then
                     If .ReservedField2 <> "" Then
-                        Str = Str & .ReservedField2 & ","
+                        InsertQuery = InsertQuery & .ReservedField2 & ","
                     End If
                 End If
                 ' The trailing comma is cut here. With no column configured there is no comma,
                 ' so Remove(-1) throws and the handler below drops the punch.
-                Str = Str.Remove(Str.LastIndexOf(","))
-                Str = Str & ") "
-                Str = Str & "Values("
+                InsertQuery = InsertQuery.Remove(InsertQuery.LastIndexOf(","))
+                InsertQuery = InsertQuery & ") "
+                InsertQuery = InsertQuery & "Values("
                 If .EmployeeCode <> "" Then
-                    Str = Str & objDeviceLogs.DeviceEmpCode & ","
+                    InsertQuery = InsertQuery & objDeviceLogs.DeviceEmpCode & ","
                 End If
                 If .LogDateTime <> "" Then
-                    Str = Str & "'" & CDate(objDeviceLogs.LogDateInString).ToString(.LogDateTimeFormat) & "',"
+                    InsertQuery = InsertQuery & "'" & CDate(objDeviceLogs.LogDateInString).ToString(.LogDateTimeFormat) & "',"
                 End If
                 If .LogDate <> "" Then
-                    Str = Str & "'" & CDate(objDeviceLogs.LogDateInString).ToString(.LogDateFormat) & "',"
+                    InsertQuery = InsertQuery & "'" & CDate(objDeviceLogs.LogDateInString).ToString(.LogDateFormat) & "',"
                 End If
                 If .LogTime <> "" Then
-                    Str = Str & "'" & CDate(objDeviceLogs.LogDateInString).ToString(.LogTimeFormat) & "',"
+                    InsertQuery = InsertQuery & "'" & CDate(objDeviceLogs.LogDateInString).ToString(.LogTimeFormat) & "',"
                 End If
                 If .Direction <> "" Then
                     ' Every punch reaching here is "in" or "out", so anything not "in" is sent
                     ' as OutValue.
-                    Str = Str & "'" & IIf(objDeviceLogs.DeviceDirection = "in", .InValue, .OutValue) & "',"
+                    InsertQuery = InsertQuery & "'" & IIf(objDeviceLogs.DeviceDirection = "in", .InValue, .OutValue) & "',"
                 End If
                 If .WorkCode <> "" Then
-                    Str = Str & objDeviceLogs.WorkCode & ","
+                    InsertQuery = InsertQuery & objDeviceLogs.WorkCode & ","
                 End If
                 If .IsReservedField1 <> 0 Then
                     If .ReservedField1 <> "" Then
                         ' Reserved values are inserted exactly as stored, with no quoting. A
                         ' text value must therefore already carry its own quotes.
-                        Str = Str & .ReservedField1Value & ","
+                        InsertQuery = InsertQuery & .ReservedField1Value & ","
                     End If
                 End If
                 If .IsReservedField2 <> 0 Then
                     If .ReservedField2 <> "" Then
-                        Str = Str & .ReservedField2Value & ","
+                        InsertQuery = InsertQuery & .ReservedField2Value & ","
                     End If
                 End If
-                Str = Str.Remove(Str.LastIndexOf(","))
-                Str = Str & ") "
+                InsertQuery = InsertQuery.Remove(InsertQuery.LastIndexOf(","))
+                InsertQuery = InsertQuery & ") "
 
                 Dim ConnectionData As String = ""
                 Dim DatabaseData As String = ""
@@ -1204,9 +1201,9 @@ Public Class ServiceManagement
 
                 objErrorObject.Message = ""
                 If .DatabaseType = "My Sql" Then
-                    AddDeviceLogsToParallelMySqlDatabase(Str, SelectQuery, ConnectionData, objErrorObject)
+                    AddDeviceLogsToParallelMySqlDatabase(InsertQuery, SelectQuery, ConnectionData, objErrorObject)
                 Else
-                    AddDeviceLogsToParallelDatabase(Str, SelectQuery, ConnectionData, objErrorObject)
+                    AddDeviceLogsToParallelDatabase(InsertQuery, SelectQuery, ConnectionData, objErrorObject)
                 End If
             Catch ex As Exception
 

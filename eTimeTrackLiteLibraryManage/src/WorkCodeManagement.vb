@@ -162,8 +162,8 @@ Public Class WorkCodeManagement
 
                 Dim TemporaryDatatable As New DataTable
                 Dim month, year As Integer
-                month = Convert.ToDateTime(currentdate).Month
-                year = Convert.ToDateTime(currentdate).Year
+                month = currentdate.Month
+                year = currentdate.Year
                 Dim MonthyrString As String
                 MonthyrString = month & "_" & year
                 MonthyrString = "DeviceLogs_" & MonthyrString
@@ -247,8 +247,8 @@ Public Class WorkCodeManagement
 
                 Dim TemporaryDatatable As New DataTable
                 Dim month, year As Integer
-                month = Convert.ToDateTime(currentdate).Month
-                year = Convert.ToDateTime(currentdate).Year
+                month = currentdate.Month
+                year = currentdate.Year
                 Dim MonthyrString As String
                 MonthyrString = month & "_" & year
                 MonthyrString = "DeviceLogs_" & MonthyrString
