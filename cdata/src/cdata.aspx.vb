@@ -91,7 +91,6 @@ Public Class cdata
                         If Not AddDeviceOperationLogs(msg, SerialNumber) Then
                             Response.Redirect("aaaaaaaaaaa.aspx")
                         End If
-                        Dim str As String = Mid(msg, 1, 8)
                         If Not ExecuteOperation(SerialNumber, msg) Then
                             Response.Redirect("aaaaaaaaaaa.aspx")
                         End If
@@ -111,19 +110,18 @@ Public Class cdata
 
     Public Function GB2312ToUTF8(toConv As Byte()) As String
         Dim converted As Byte()
-        Dim inputEncoding = System.Text.Encoding.UTF8
-        Dim outputEncoding = System.Text.Encoding.GetEncoding(936)
+        Dim targetEncoding = System.Text.Encoding.UTF8
+        Dim sourceEncoding = System.Text.Encoding.GetEncoding(936)
 
-        converted = System.Text.Encoding.Convert(outputEncoding, inputEncoding, toConv)
+        converted = System.Text.Encoding.Convert(sourceEncoding, targetEncoding, toConv)
 
         Return System.Text.Encoding.UTF8.GetString(converted)
     End Function
 
     Public Function AddDeviceOperationLogs(ByVal strdata As String, ByVal SerialNo As String) As Boolean
         Dim objErrorObj As New eTimeTrackLiteLibrary.Data.Common.ErrorObj
-        Dim DeviceLogId As Integer = 0
+        Dim DeviceOperationLogCode As Integer = 0
         Dim DeviceLogDateTime As String = ""
-        Dim DeviceLogInfo As String = ""
         Dim arrDeviceLogs() As String
         Dim arrDeviceLogDetails() As String
         Dim i As Integer
@@ -134,9 +132,9 @@ Public Class cdata
 
             If arrDeviceLogDetails(0).Contains("OPLOG") Then
 
-                DeviceLogId = arrDeviceLogDetails(0).Replace("OPLOG ", "")
+                DeviceOperationLogCode = arrDeviceLogDetails(0).Replace("OPLOG ", "")
                 DeviceLogDateTime = CDate(arrDeviceLogDetails(2)).ToString("yyyy-MM-dd HH:mm:ss")
-                eTimeTrackLiteLibrary.Manage.DeviceManagement.AddDeviceOperationLogs(DeviceLogId, DeviceLogDateTime, SerialNo, objErrorObj)
+                eTimeTrackLiteLibrary.Manage.DeviceManagement.AddDeviceOperationLogs(DeviceOperationLogCode, DeviceLogDateTime, SerialNo, objErrorObj)
                 If ErrorOccured(objErrorObj, HidePasswords(arrDeviceLogs(i) & "/" & strdata)) Then
                     Return False
                 End If
@@ -197,7 +195,6 @@ Public Class cdata
         Try
             While i < DeviceLogs.Length - 1
                 Dim IsDuplicateAllowedAndDuplicateFound As Boolean = False
-                DeviceLogs(i) = DeviceLogs(i).Replace(vbTab, vbTab)
                 Dim DeviceLogDetail() As String = DeviceLogs(i).Split(vbTab)
                 Dim objDeviceLog As New eTimeTrackLiteLibrary.Data.Master.DeviceLogs
                 Dim objErrorObj As New eTimeTrackLiteLibrary.Data.Common.ErrorObj
@@ -339,7 +336,6 @@ Public Class cdata
                 InsertionQuery &= "'" & CDate(objDeviceLogs.LogDateInString).ToString(paralleldatabasedetail.LogTimeFormat) & "',"
             End If
             If paralleldatabasedetail.Direction <> "" Then
-                Dim LogStatus As String = ""
                 InsertionQuery &= "'" & IIf(objDeviceLogs.DeviceDirection = "in", paralleldatabasedetail.InValue, paralleldatabasedetail.OutValue) & "',"
             End If
             If paralleldatabasedetail.WorkCode <> "" Then
@@ -403,7 +399,6 @@ Public Class cdata
 
     Public Sub SendOptionsToDevice(ByVal SerialNumber As String)
         Dim objError As New eTimeTrackLiteLibrary.Data.Common.ErrorObj
-        Dim objDevice As New eTimeTrackLiteLibrary.Data.Master.Device
         Dim DeviceTransactionStamp, DeviceOperationStamp, TimeZone As String
         DeviceTransactionStamp = ""
         DeviceOperationStamp = ""
@@ -430,11 +425,9 @@ Public Class cdata
     End Sub
 
     Public Function ErrorOccured(ByVal objError As eTimeTrackLiteLibrary.Data.Common.ErrorObj, ByVal StrData As String) As Boolean
-        Dim objErr As New eTimeTrackLiteLibrary.Data.Common.ErrorObj
         If objError.Message <> "" And objError.Message <> "duplicate" Then
             Dim objErrorObj As New eTimeTrackLiteLibrary.Data.Common.ErrorObj
             DeviceManagement.AddDeviceErrorMessage(Request.QueryString("SN"), objError.Message, StrData, Now.ToString("yyyy-MM-dd HH:mm"), objErrorObj)
-            Dim x As String = objError.Message
             Return True
         End If
         Return False
@@ -501,13 +494,13 @@ Public Class cdata
     End Function
 
     Public Function AddUsers(ByVal SerialNo As String, ByVal strData As String) As Boolean
-        Dim EmpCode, EmpName, Privilege, Password, CardNumber, FingerVerificationNo As String
-        EmpCode = ""
-        EmpName = ""
+        Dim FaceTemplate, DevicePrivilege, BioVersion, Password, CardNumber, DeviceGroup As String
+        FaceTemplate = ""
+        DevicePrivilege = ""
         Password = ""
         CardNumber = ""
-        FingerVerificationNo = ""
-        Privilege = "9"
+        DeviceGroup = ""
+        BioVersion = "9"
         Dim ftr As New ArrayList
 
         strData = strData.Replace(vbLf, vbCrLf)
@@ -517,15 +510,13 @@ Public Class cdata
             While ((i < DeviceLogs.Length))
                 Dim DeviceLogDetail1() As String = DeviceLogs(i).Split("=")
                 If DeviceLogDetail1(0).Contains("USER PIN") Then
-
-                    DeviceLogs(i) = DeviceLogs(i).Replace(vbTab, vbTab)
                     Dim DeviceLogDetails() As String = DeviceLogs(i).Split(vbTab)
                     Dim objEmployee As New eTimeTrackLiteLibrary.Data.Master.Employee
                     Dim objErrorObj As New eTimeTrackLiteLibrary.Data.Common.ErrorObj
                     objEmployee.DeviceCode = DeviceLogDetails(0).Replace("USER PIN=", "")
                     objEmployee.DeviceCode = Microsoft.VisualBasic.Trim(objEmployee.DeviceCode.Replace(Chr(10), ""))
                     objEmployee.EmployeeName = Microsoft.VisualBasic.Trim(DeviceLogDetails(1).Replace("Name=", ""))
-                    EmpName = DeviceLogDetails(2).Replace("Pri=", "")
+                    DevicePrivilege = DeviceLogDetails(2).Replace("Pri=", "")
                     Password = DeviceLogDetails(3).Replace("Passwd=", "")
                     CardNumber = ""
                     Try
@@ -535,17 +526,17 @@ Public Class cdata
                     Catch ex As Exception
                     End Try
 
-                    FingerVerificationNo = 0
+                    DeviceGroup = 0
                     Try
                         If DeviceLogDetails(5).Contains("Grp=") Then
-                            FingerVerificationNo = DeviceLogDetails(5).Replace("Grp=", "")
+                            DeviceGroup = DeviceLogDetails(5).Replace("Grp=", "")
                         End If
                     Catch ex As Exception
                     End Try
                     Dim EmployeeId As Integer = 0
                     DeviceManagement.getEmployeeIdbyDeviceCodeForWeb(objEmployee.DeviceCode, 1, EmployeeId, objErrorObj, "", 0)
                     objErrorObj = New eTimeTrackLiteLibrary.Data.Common.ErrorObj
-                    eTimeTrackLiteLibrary.Manage.DeviceManagement.SaveEmployeeBioForWeb(EmployeeId, objEmployee.EmployeeName, Password, CardNumber, CInt(FingerVerificationNo), ftr, EmpCode, Privilege, objErrorObj, -1)
+                    eTimeTrackLiteLibrary.Manage.DeviceManagement.SaveEmployeeBioForWeb(EmployeeId, objEmployee.EmployeeName, Password, CardNumber, CInt(DeviceGroup), ftr, FaceTemplate, BioVersion, objErrorObj, -1)
                     If ErrorOccured(objErrorObj, HidePasswords(DeviceLogs(i) & "/" & strData)) Then
                         Return False
                     End If
@@ -562,18 +553,15 @@ Public Class cdata
     End Function
 
     Public Function AddUserFPs(ByVal strData As String) As Boolean
-        Dim EmpCode, FIDNo, FringerTemplate, Privilege As String
-        Dim FingerSize, FingerVerificationNo As Integer
+        Dim FaceTemplate, FIDNo, FringerTemplate, BioVersion As String
+        Dim FingerSize, DeviceGroup As Integer
         Dim objErrorObj As New eTimeTrackLiteLibrary.Data.Common.ErrorObj
-        EmpCode = ""
+        FaceTemplate = ""
         FIDNo = ""
-        Dim Password = ""
         FingerSize = 0
-        FingerVerificationNo = 0
+        DeviceGroup = 0
         FringerTemplate = ""
-        Privilege = "9"
-        EmpCode = ""
-        FIDNo = ""
+        BioVersion = "9"
         Dim ftr As ArrayList
         strData = strData.Replace(vbLf, vbCrLf)
         Dim DeviceLogs() As String = strData.Split(vbCrLf)
@@ -585,16 +573,15 @@ Public Class cdata
                     ftr = New ArrayList
                     Dim objEmployee As New eTimeTrackLiteLibrary.Data.Master.Employee
                     objErrorObj = New eTimeTrackLiteLibrary.Data.Common.ErrorObj
-                    DeviceLogs(i) = DeviceLogs(i).Replace(vbTab, vbTab)
                     Dim DeviceLogDetails() As String = DeviceLogs(i).Split(vbTab)
                     objEmployee.DeviceCode = DeviceLogDetails(0).Replace("FP PIN=", "")
                     objEmployee.DeviceCode = Microsoft.VisualBasic.Trim(objEmployee.DeviceCode.Replace(Chr(10), ""))
                     FIDNo = DeviceLogDetails(1).Replace("FID=", "")
                     FingerSize = DeviceLogDetails(2).Replace("Size=", "")
                     If FingerSize < 700 Then
-                        Privilege = "9"
+                        BioVersion = "9"
                     Else
-                        Privilege = "10"
+                        BioVersion = "10"
                     End If
                     FringerTemplate = DeviceLogDetails(4).Replace("TMP=", "")
                     ftr.Add(FringerTemplate)
@@ -605,7 +592,7 @@ Public Class cdata
                     UserName = ""
                     UserPassword = ""
                     CardNumber = ""
-                    DeviceManagement.SaveEmployeeBioForWeb(Id, UserName, UserPassword, CardNumber, FingerVerificationNo, ftr, EmpCode, Privilege, objErrorObj, CInt(FIDNo))
+                    DeviceManagement.SaveEmployeeBioForWeb(Id, UserName, UserPassword, CardNumber, DeviceGroup, ftr, FaceTemplate, BioVersion, objErrorObj, CInt(FIDNo))
                     If ErrorOccured(objErrorObj, DeviceLogs(i) & "/" & strData) Then
                         Return False
                     End If
