@@ -11,13 +11,13 @@ Imports Mono.Data.Sqlite
 Public Class PageHost
     Implements IDisposable
 
-    Private Shared ReadOnly PartDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
+    Private Shared ReadOnly ProjectDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
     Public ReadOnly DatabaseFile As String = Path.Combine(Path.GetTempPath(), "cdata-test-" & Guid.NewGuid().ToString("N") & ".db")
 
     Public Sub New()
         Using conn As New SqliteConnection("Data Source=" & DatabaseFile)
             conn.Open()
-            Using cmd As New SqliteCommand(File.ReadAllText(Path.Combine(PartDir,
+            Using cmd As New SqliteCommand(File.ReadAllText(Path.Combine(ProjectDir,
                 "../eTimeTrackLiteLibraryManage/src/eTimeTrackLiteLibrary/Database/eTimeTrackLite.sql")), conn)
                 cmd.ExecuteNonQuery()
             End Using
@@ -48,7 +48,7 @@ Public Class PageHost
     End Sub
 
     Private Shared Sub Run(ByVal Script As String, Optional ByVal Argument As String = "")
-        Dim objStart As New Diagnostics.ProcessStartInfo("/bin/sh", """" & Path.Combine(PartDir, "host", Script) & """ """ & Argument & """")
+        Dim objStart As New Diagnostics.ProcessStartInfo("/bin/sh", """" & Path.Combine(ProjectDir, "host", Script) & """ """ & Argument & """")
         objStart.UseShellExecute = False
         objStart.EnvironmentVariables("PORT") = "8093"
         Using objProcess As Diagnostics.Process = Diagnostics.Process.Start(objStart)
